@@ -57,13 +57,15 @@ Partial Friend MustInherit Class ConversionStep
         oTraceSW = iTraceSW
     End Sub 'Init
 
-    Friend ReadOnly Property StepText() As String
+    Friend MustOverride Function Execute() As Boolean Implements IWADConversionStep.Execute
+
+    Friend ReadOnly Property StepText() As String Implements IWADConversionStep.StepText
         Get
             Return oStepText
         End Get
     End Property 'StepText
 
-    Friend ReadOnly Property StepTextLong() As String
+    Friend ReadOnly Property StepTextLong() As String Implements IWADConversionStep.StepTextLong
         Get
             Return oStepText
         End Get
@@ -135,7 +137,7 @@ Partial Friend MustInherit Class ConversionStep
         End Set
     End Property 'TextIN
 
-    Friend ReadOnly Property TextOut() As String
+    Friend ReadOnly Property TextOut() As String Implements IWADConversionStep.TextOut
         Get
             Return oTextOut
         End Get

@@ -163,7 +163,7 @@ Public MustInherit Class Converter
         End Set
     End Property 'TextIN
 
-    Public ReadOnly Property TextOut() As String
+    Public ReadOnly Property TextOut() As String Implements IWADConversion.TextOut
         Get
             Return oCurrText
         End Get
@@ -203,7 +203,7 @@ Public MustInherit Class Converter
     ''' text. After the first step not in state Executed no further step runs and the result is
     ''' Aborted; with no steps the output is the input.
     ''' </summary>
-    Public Function Convert() As IWADConversion.EnumConversionResult _
+    Public Overridable Function Convert() As IWADConversion.EnumConversionResult _
     Implements IWADConversion.Convert
 
         Dim bOK As Boolean = True

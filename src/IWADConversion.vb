@@ -33,6 +33,7 @@ Public Interface IWADConversion
     Property ConversionTechname() As String
 
     Property TextIN() As String
+    ReadOnly Property TextOut() As String
     WriteOnly Property Silent() As Boolean
 #End Region
 

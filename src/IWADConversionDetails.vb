@@ -13,6 +13,10 @@ Public Interface IWADConversionDetails
     ReadOnly Property DtvStepList() As DataView
     ReadOnly Property DtaConversionSummary() As CONVERSIONLOG.CONVERSIONSUMMARYDataTable
     Function ExecuteStep(ByVal i As Integer) As Boolean
+    Property TextInStep(ByVal i As Integer) As String
+    ReadOnly Property TextOutStep(ByVal index As Integer) As String
+    ReadOnly Property StepText(ByVal index As Integer) As String
+    ReadOnly Property StepTextLong(ByVal index As Integer) As String
     Sub RaiseStatusBar(ByVal iMsg As String)
 
     Property TraceSW() As System.Diagnostics.TraceSwitch
@@ -50,6 +54,10 @@ Public Interface IWADConversionStep
     ''' This is the run state shared with the whole conversion, not the step's severity.
     ''' </summary>
     ReadOnly Property State() As IWADConversion.EnumState
+    ReadOnly Property TextOut() As String
+    ReadOnly Property StepText() As String
+    ReadOnly Property StepTextLong() As String
+    Function Execute() As Boolean
 
 #End Region
 

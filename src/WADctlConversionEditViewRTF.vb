@@ -411,8 +411,8 @@ Public Class WADctlConversionEditViewRTF
     'start a new timer with every new edit.
     Private Sub RTFEditVerify()
         Const Case1 As Integer = 1
-        Dim iRet As BISPParseMain.ParseResults
         Dim sSimulate As String
+        Dim iRet As BISPParseMain.ParseResults = ParseAndAnalyseXX(oMyTemplate, ocxRTFHTML.Text, sSimulate)
         Dim oDlgDiff As WADdlgConversionDiff
         If iRet <> BISPParseMain.ParseResults.Ok Then
             If chkDiffFirst.Checked Then

@@ -46,7 +46,7 @@ Friend Class WADdlgConversionEdit
         Refresh()
         ' The edited text goes into both the step's slot and TextIN before ExecuteStep runs the
         ' step.
-        oConverterIn.Item(ConversionStep.StepNO) = rtfControl1.Text
+        oConverterIn.TextInStep(ConversionStep.StepNO) = rtfControl1.Text
         oConverterIn.TextIN = rtfControl1.Text
         oConverterIn.ExecuteStep(mConversionStep.StepNO)
         ToolTip1.SetToolTip(lblRes, mConversionStep.State.ToString)

@@ -19,7 +19,7 @@ Partial Class frmConversionParse
     'NOTE: The following procedure is required by the Windows Form Designer
     'It can be modified using the Windows Form Designer.  
     'Do not modify it using the code editor.
-    Friend WithEvents ctlConvParseErrors As Global.WADctlConversionParseErrors
+    Friend WithEvents ctlConvParseErrors As WADctlConversionParseErrors
     Friend WithEvents ctlEditConversion As WADctlConversionEditViewRTF
     Friend WithEvents btnOK As com.sap.bi.et.wad.ui.Forms.Button
     Friend WithEvents btnCancel As com.sap.bi.et.wad.ui.Forms.Button
@@ -31,7 +31,7 @@ Partial Class frmConversionParse
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Dim resources As System.Resources.ResourceManager = New System.Resources.ResourceManager(GetType(frmConversionParse))
-        Me.ctlConvParseErrors = New Global.WADctlConversionParseErrors
+        Me.ctlConvParseErrors = New WADctlConversionParseErrors
         Me.ctlEditConversion = New WADctlConversionEditViewRTF
         Me.btnOK = New com.sap.bi.et.wad.ui.Forms.Button
         Me.btnCancel = New com.sap.bi.et.wad.ui.Forms.Button

@@ -16,6 +16,21 @@ Public Class frmConversionParse
 
     End Sub
 
+    ''' <summary>
+    ''' Shows the form with iText to fix. Returns the template that Continue loaded, or Nothing
+    ''' on Abort; ioForm receives the form.
+    ''' </summary>
+    Friend Shared Function ManualAssistance(ByVal iText As String, ByRef ioForm As frmConversionParse) As com.sap.bi.et.common.BExXMLServices.BExXMLDoc
+        ioForm = New frmConversionParse
+        ioForm.ctlEditConversion.TextIn = iText
+        ioForm.ctlEditConversion.oMyTemplate = New com.sap.bi.et.common.BExXMLServices.BExXMLDoc
+        ioForm.ctlEditConversion.SetRTF(iText)
+        If com.sap.bi.et.wad.wadconst.WADDialogStarter.ShowDialog(ioForm) <> DialogResult.OK Then
+            Return Nothing
+        End If
+        Return ioForm.ctlEditConversion.oMyTemplate
+    End Function
+
 #Region "frmManualAssistance_Load"
 
     ''' <summary>

@@ -75,6 +75,15 @@ Namespace J2T
                 End If
             End Get
         End Property
+        ''' <summary>
+        ''' The text that the parse step takes in: its input once it has run, else the running text.
+        ''' </summary>
+        Public ReadOnly Property TextPriorParser() As String
+            Get
+                If mStePARSEJSPDOC Is Nothing OrElse mStePARSEJSPDOC.State = IWADConversion.EnumState.Initial Then Return oCurrText
+                Return CType(mStePARSEJSPDOC, IWADConversionStep).TextIN
+            End Get
+        End Property
         Public ReadOnly Property XDocOut() As BExXMLDoc
             Get
                 Return oXDocOut

@@ -105,7 +105,7 @@ Namespace NIY
         ''' <summary>
         ''' Always shows the message and returns Aborted, whatever the input; no text is changed.
         ''' </summary>
-        Public Function Convert() As IWADConversion.EnumConversionResult
+        Public Overrides Function Convert() As IWADConversion.EnumConversionResult
             MsgBox("This Conversion is not Implemented Yet and will therefore fail now!", MsgBoxStyle.OkOnly, "NIY")
             Return IWADConversion.EnumConversionResult.Aborted
         End Function

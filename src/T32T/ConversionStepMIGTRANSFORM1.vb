@@ -71,7 +71,7 @@ Namespace T32T
 					' With no backend connection the nine parts come from the local files
 					' data1.xsl to data9.xsl. A missing file leaves its part Nothing.
 					If CommunicationFactory.Connected Then
-						State.ServerCall("RZX2.RZX2_MIG3X70_DATA_GET", Nothing)
+						com.sap.bi.et.common.appl.State.ServerCall("RZX2.RZX2_MIG3X70_DATA_GET", Nothing)
 						Try
 							CommunicationFactory.RZX2.RZX2_MIG3X70_DATA_GET(lxslt1, lxslt2, lxslt3, lxslt4, lxslt5, lxslt6, lxslt7, lxslt8, lxslt9, sFunc, lno, lmsg)
 							WADRFCMessageDisplay.processRFCResult(lmsg, lno, sFunc, "RZX2_MIG3X70_DATA_GET")
@@ -79,7 +79,7 @@ Namespace T32T
 							lno = WADRFCMessageDisplay.ProcessRFCException(exRFC, lno, "RZX2_MIG3X70_DATA_GET")
 							Log.Debug.Exception("XSLT-Conversion: ", exRFC)
 						End Try
-						State.Free()
+						com.sap.bi.et.common.appl.State.Free()
 						If lno <> 0 Then
 							'this condition can be ignored, because it is checked in processRFCResult
 						End If
@@ -425,7 +425,7 @@ Namespace T32T
 			Dim lno As Integer
 
 			If Not pLoaded Then
-				State.ServerCall("RZX2.RZX2_TEMPLATE_GET", Nothing)
+				com.sap.bi.et.common.appl.State.ServerCall("RZX2.RZX2_TEMPLATE_GET", Nothing)
 				Try
 					' Basic initialisation of all the Tables, without this I get Null References exception
 					CommunicationFactory.RZX2.RZX2_TEMPLATE_GET_CreateTables(ltitparams, ltttemplate, ltblobdata, ltblobinfo, ltitem, ltitemattr, ltitemblobdata, ltitemblobinfo, lteparams)
@@ -442,7 +442,7 @@ Namespace T32T
 					Log.Debug.Exception(ex2, Nothing)
 				End Try
 
-				State.Free()
+				com.sap.bi.et.common.appl.State.Free()
 				pTemplate = lTemplate
 				pitparams = ltitparams
 				pttemplate = ltttemplate

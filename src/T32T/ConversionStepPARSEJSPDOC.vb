@@ -50,6 +50,24 @@ Namespace T32T
 			
 		End Function
 		
+		''' <summary>
+		''' The interactive parse: a person fixes the text in frmConversionParse. Continue makes
+		''' the template the output; Abort aborts the step.
+		''' </summary>
+		Friend Function ExecuteVisual() As Boolean
+			Me.ResetList()
+			Dim lTemplate As BExXMLServices.BExXMLDoc = frmConversionParse.ManualAssistance(oTextIn, ocxConversionPane)
+			Me.oXDocOut = Nothing
+			If lTemplate Is Nothing Then
+				oTextOut = ""
+				Me.oState = IWADConversion.EnumState.Aborted
+				Return False
+			End If
+			oTextOut = lTemplate.ToIndentString
+			Me.oState = IWADConversion.EnumState.Executed
+			Return True
+		End Function
+		
 		Public ReadOnly Property XDocOut() As BExXMLServices.BExXMLDoc
 			Get
 				Return oXDocOut

@@ -1,0 +1,103 @@
+' Stand-in for the host program's diff window (namespace com.sap.bi.et.common.BExDiffViewer):
+' three texts side by side, the lines that differ marked, the comparison handed on to DiffPlex.
+Imports DiffPlex
+
+Namespace com.sap.bi.et.common.BExDiffViewer
+
+    Public Class frmDiff
+        Inherits Form
+
+        Private ReadOnly mOrig As New RichTextBox()
+        Private ReadOnly mParse As New RichTextBox()
+        Private ReadOnly mEdit As New RichTextBox()
+
+        Public Sub New()
+            Me.Size = New Size(1000, 600)
+            Dim lTable As New TableLayoutPanel()
+            lTable.Dock = DockStyle.Fill
+            lTable.ColumnCount = 3
+            lTable.RowCount = 2
+            lTable.RowStyles.Add(New RowStyle(SizeType.AutoSize))
+            lTable.RowStyles.Add(New RowStyle(SizeType.Percent, 100))
+            Dim lCol As Integer = 0
+            For Each lPair As KeyValuePair(Of String, RichTextBox) In New KeyValuePair(Of String, RichTextBox)() { _
+                    New KeyValuePair(Of String, RichTextBox)("Original", mOrig), _
+                    New KeyValuePair(Of String, RichTextBox)("Result", mParse), _
+                    New KeyValuePair(Of String, RichTextBox)("Edited", mEdit)}
+                lTable.ColumnStyles.Add(New ColumnStyle(SizeType.Percent, 33.3!))
+                Dim lLabel As New Label()
+                lLabel.Text = lPair.Key
+                lLabel.AutoSize = True
+                lPair.Value.Dock = DockStyle.Fill
+                lPair.Value.ReadOnly = True
+                lPair.Value.WordWrap = False
+                lTable.Controls.Add(lLabel, lCol, 0)
+                lTable.Controls.Add(lPair.Value, lCol, 1)
+                lCol += 1
+            Next
+            Me.Controls.Add(lTable)
+        End Sub
+
+        Public Property TextOrig() As String
+            Get
+                Return mOrig.Text
+            End Get
+            Set(ByVal Value As String)
+                mOrig.Text = Value
+            End Set
+        End Property
+
+        Public Property TextParse() As String
+            Get
+                Return mParse.Text
+            End Get
+            Set(ByVal Value As String)
+                mParse.Text = Value
+            End Set
+        End Property
+
+        Public Property TextEdit() As String
+            Get
+                Return mEdit.Text
+            End Get
+            Set(ByVal Value As String)
+                mEdit.Text = Value
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' Marks in red the lines of the original that the result lacks, and the lines of the
+        ''' result and the edited text that the text before them lacks.
+        ''' </summary>
+        Public Sub Diff()
+            Mark(mOrig, mParse)
+            Mark(Nothing, mEdit)
+            Mark(mParse, mEdit)
+        End Sub
+
+        Private Shared Sub Mark(ByVal iOld As RichTextBox, ByVal iNew As RichTextBox)
+            If iOld Is Nothing Then
+                iNew.SelectAll()
+                iNew.SelectionBackColor = iNew.BackColor
+                Return
+            End If
+            Dim lResult As Model.DiffResult = Differ.Instance.CreateLineDiffs(iOld.Text, iNew.Text, False)
+            For Each lBlock As Model.DiffBlock In lResult.DiffBlocks
+                MarkLines(iOld, lBlock.DeleteStartA, lBlock.DeleteCountA)
+                MarkLines(iNew, lBlock.InsertStartB, lBlock.InsertCountB)
+            Next
+            iNew.Select(0, 0)
+        End Sub
+
+        Private Shared Sub MarkLines(ByVal iBox As RichTextBox, ByVal iFirst As Integer, ByVal iCount As Integer)
+            For i As Integer = iFirst To iFirst + iCount - 1
+                If i < iBox.Lines.Length Then
+                    iBox.Select(iBox.GetFirstCharIndexFromLine(i), iBox.Lines(i).Length)
+                    iBox.SelectionBackColor = Color.LightCoral
+                End If
+            Next
+        End Sub
+
+    End Class
+
+End Namespace
