@@ -1,0 +1,54 @@
+Imports System.Xml
+Imports com.sap.bi.et.common
+Imports com.sap.bi.et.wad.conv.J2T
+
+Public Class J2TConversionTests
+
+    Friend Const cPage As String = _
+        "<%@ taglib uri=""bitld"" prefix=""bi"" %>" & vbCrLf & _
+        "<%@ page language=""java"" %>" & vbCrLf & _
+        "<html><body>" & vbCrLf & _
+        "<%-- a comment --%>" & vbCrLf & _
+        "<div class=""<%= style %>"">text</div>" & vbCrLf & _
+        "<% int i = 0; %>" & vbCrLf & _
+        "<bi:item name=""x""/>" & vbCrLf & _
+        "</body></html>"
+
+    Public Sub New()
+        BExTrace.TrcBatch.Level = TraceLevel.Error
+    End Sub
+
+    <Fact>
+    Public Sub BatchConversionMakesATemplate()
+        Dim lConverter As New J2TConverterIn10()
+        lConverter.TextIN = cPage
+        Assert.Equal(IWADConversion.EnumConversionResult.Success, lConverter.Convert())
+
+        Dim lDoc As New XmlDocument()
+        lDoc.LoadXml(lConverter.TextOut)
+        Dim lNs As New XmlNamespaceManager(lDoc.NameTable)
+        lNs.AddNamespace("bi", "http://xml.sap.com/2005/01/bi/wad/bisp")
+        lNs.AddNamespace("jsp", "http://java.sun.com/JSP/Page")
+        Assert.Equal("bi:bisp", lDoc.DocumentElement.Name)
+        Assert.Equal("http://xml.sap.com/2005/01/bi/wad/bisp", lDoc.DocumentElement.GetAttribute("xmlns:bi"))
+        Assert.NotNull(lDoc.SelectSingleNode("//bi:jspattribute[@name='class']", lNs))
+        Assert.NotNull(lDoc.SelectSingleNode("//bi:jspcomment", lNs))
+        Assert.NotNull(lDoc.SelectSingleNode("//jsp:directive.page[@language='java']", lNs))
+        Assert.Contains("int i = 0;", lDoc.SelectSingleNode("//jsp:scriplet/@content", lNs).Value)
+    End Sub
+
+    <Fact>
+    Public Sub TheLogRecordsTheStepsThatMatchedWhenSilent()
+        Dim lConverter As New J2TConverterIn10()
+        lConverter.Silent = True
+        lConverter.TextIN = cPage
+        lConverter.Convert()
+        Dim lSteps As New HashSet(Of String)()
+        For Each lRow As CONVERSIONLOG.CONVERSIONSTEPRow In lConverter.DtaStepList.Rows
+            lSteps.Add(lRow.STEPID)
+        Next
+        Assert.Contains("JSPCOMMENTS", lSteps)
+        Assert.Contains("INSERTROOT", lSteps)
+    End Sub
+
+End Class
