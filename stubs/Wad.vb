@@ -136,22 +136,26 @@ Namespace com.sap.bi.et.wad.WADServices
 
     Public Class WADsBIXDoc
         ''' <summary>
-        ''' Returns the child of iParent that matches iTemplate (same name and name attribute), or
-        ''' appends a copy of iTemplate without children when there is none.
+        ''' Returns the child of iParent that matches iTemplate (same name, and same name, type and
+        ''' index attributes), or appends iTemplate, imported with its children, when there is none.
         ''' </summary>
         Public Shared Function GetOrCreateMatchingParamNode(ByVal iParent As XmlElement, ByVal iTemplate As XmlElement, ByVal iCreate As Boolean) As XmlElement
             For Each lNode As XmlNode In iParent.ChildNodes
                 Dim lElement As XmlElement = TryCast(lNode, XmlElement)
                 If lElement IsNot Nothing AndAlso lElement.LocalName = iTemplate.LocalName AndAlso _
                    lElement.NamespaceURI = iTemplate.NamespaceURI AndAlso _
-                   lElement.GetAttribute("name") = iTemplate.GetAttribute("name") Then
+                   lElement.GetAttribute("name") = iTemplate.GetAttribute("name") AndAlso _
+                   lElement.GetAttribute("type") = iTemplate.GetAttribute("type") AndAlso _
+                   lElement.GetAttribute("index") = iTemplate.GetAttribute("index") Then
                     Return lElement
                 End If
             Next
             If Not iCreate Then Return Nothing
-            Dim lNew As XmlElement = CType(iParent.OwnerDocument.ImportNode(iTemplate, False), XmlElement)
-            iParent.AppendChild(lNew)
-            Return lNew
+            Dim lNew As XmlElement = iTemplate
+            If lNew.OwnerDocument IsNot iParent.OwnerDocument Then
+                lNew = CType(iParent.OwnerDocument.ImportNode(iTemplate, True), XmlElement)
+            End If
+            Return CType(iParent.AppendChild(lNew), XmlElement)
         End Function
     End Class
 

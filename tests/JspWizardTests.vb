@@ -1,0 +1,66 @@
+Imports System.Data
+Imports com.sap.bi.et.common
+Imports com.sap.bi.et.wad.conv.J2T
+
+Public Class JspWizardTests
+
+    Public Sub New()
+        BExTrace.TrcBatch.Level = TraceLevel.Off
+    End Sub
+
+    Friend Shared Function Find(Of T As Control)(ByVal iParent As Control, ByVal iName As String) As T
+        Return CType(iParent.Controls.Find(iName, True)(0), T)
+    End Function
+
+    <Fact>
+    Public Sub TheRunButtonConvertsThePage()
+        Dim lConverter As New J2TConverterIn10()
+        Using lDialog As New WADdlgConversionIn()
+            lDialog.ConverterIn10 = lConverter
+            lDialog.TextIn = J2TConversionTests.cPage
+            lDialog.Show()
+            ' Interactive runs ask whether to keep the page's Java code: Yes keeps it.
+            Using lModal As Modal = Modal.Closing(DialogResult.Yes)
+                Find(Of Button)(lDialog, "btnEXECParse").PerformClick()
+            End Using
+
+            Assert.Equal("bi:bisp", lConverter.XDocOut.DocumentElement.Name)
+            Assert.Contains("bi", CType(Find(Of ComboBox)(lDialog, "cmbJSPPREFIXES").DataSource, String()))
+            Assert.True(Find(Of Button)(lDialog, "btnExit").Visible)
+            Assert.Equal("Template Conversion successfull", Find(Of StatusBar)(lDialog, "StatusBar1").Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TheSettingsControlSelectsTheDefaultStyles()
+        Using lForm As New Form()
+            Dim lSettings As New WADctlConversionSetting()
+            lForm.Controls.Add(lSettings)
+            lForm.Show()
+            Assert.Equal(0, Find(Of ComboBox)(lSettings, "cmbJAVACODESTYLE").SelectedIndex)
+            Assert.Equal(1, Find(Of ComboBox)(lSettings, "cmbJAVACOMMENTSTYLE").SelectedIndex)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TheDetailedViewRunsTheTagPrefixStep()
+        Dim lConverter As New J2TConverterIn10()
+        Using lDialog As New WADdlgConversionIn()
+            lDialog.ConverterIn10 = lConverter
+            lDialog.TextIn = J2TConversionTests.cPage
+            lDialog.Show()
+            lDialog.Menu.MenuItems(0).MenuItems(0).PerformClick()
+            Dim lVerbose As WADctlConversionInVerbose = lDialog.Controls.OfType(Of WADctlConversionInVerbose)().Single()
+            Assert.True(lVerbose.Visible)
+            Find(Of Button)(lVerbose, "btnExecJSPTaglib").PerformClick()
+
+            Assert.Contains("bi", CType(Find(Of ComboBox)(lVerbose, "cmbJSPPREFIXES").DataSource, String()))
+            Dim lView As DataView = CType(Find(Of DataGrid)(lVerbose, "dtgProtocoll").DataSource, DataView)
+            Assert.NotEqual(0, lView.Count)
+            For Each lRow As DataRowView In lView
+                Assert.Equal("STEP1PREFIXES", lRow("STEPID"))
+            Next
+        End Using
+    End Sub
+
+End Class
