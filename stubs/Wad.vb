@@ -96,7 +96,7 @@ Namespace com.sap.bi.et.wad.wadconst
     ''' Files that the host ships; the stand-ins ship theirs beside this assembly.
     ''' </summary>
     Public Class Resources
-        Friend Shared ReadOnly Folder As String = Path.GetDirectoryName(GetType(Resources).Assembly.Location)
+        Friend Shared ReadOnly Folder As String = Path.GetDirectoryName(New Uri(GetType(Resources).Assembly.CodeBase).LocalPath)
 
         Public Shared ReadOnly T35PARAMMAP As String = Path.Combine(Folder, "rules", "T35PARAMMAP.xml")
         Public Shared ReadOnly MDFile As String = Path.Combine(Folder, "rules", "RSWADMD.xml")

@@ -204,7 +204,7 @@ Namespace T32T
                         Type = EnumT35ParamType.Coll
                         ' An unknown indexed param is wrapped in an ORDEREDLIST: "COLOR_2" becomes
                         ' the list "COLOR_LIST" holding a param "COLOR" with index "2".
-                        vListNode = iParamElement.OwnerDocument.CreateElement("bi", "param", "http://xml.example/2005/01/bi/wad/bisp")
+                        vListNode = iParamElement.OwnerDocument.CreateElement("bi", "param", "http://xml.sap.com/2005/01/bi/wad/bisp")
                         vListNode.SetAttribute("type", "ORDEREDLIST")
                         vListNode.SetAttribute("name", mName & "_LIST")
                         mParameterNodeChain.Add(vListNode)

@@ -140,6 +140,9 @@ Namespace T32T
                     If mySte.State = IWADConversion.EnumState.Executed Then
                         Me.oXDocOut = CType(mySte, ConversionStepREADXML).XDocOut
                     End If
+                Case Else
+                    ' A later step's text replaces the read document as the result.
+                    Me.oXDocOut = Nothing
             End Select
 
             If mySte Is Nothing Then
