@@ -37,7 +37,7 @@ Public Class WADctlConversionParseErrors
     Private WithEvents mHTMLInputTextElement_exchangeupdate As mshtml.HTMLInputTextElementEvents2_Event
     Public HTMLValue As String
 
-    Private Function OnHTMLUpdate(ByVal e As mshtml.IHTMLEventObj) As Boolean
+    Private Function OnHTMLUpdate(ByVal e As mshtml.IHTMLEventObj) As Boolean Handles mHTMLInputTextElement_exchangeupdate.onchange
 
         mdoc = BExBrowserInplace1.Document
         Dim lOPType As String

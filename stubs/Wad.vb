@@ -96,7 +96,11 @@ Namespace com.sap.bi.et.wad.wadconst
     ''' Files that the host ships; the stand-ins ship theirs beside this assembly.
     ''' </summary>
     Public Class Resources
-        Friend Shared ReadOnly Folder As String = Path.GetDirectoryName(GetType(Resources).Assembly.Location)
+        ''' <summary>
+        ''' The assembly's own folder (CodeBase, not Location: a test runner's shadow copy holds the
+        ''' assembly without its rules folder).
+        ''' </summary>
+        Friend Shared ReadOnly Folder As String = Path.GetDirectoryName(New Uri(GetType(Resources).Assembly.CodeBase).LocalPath)
 
         Public Shared ReadOnly T35PARAMMAP As String = Path.Combine(Folder, "rules", "T35PARAMMAP.xml")
         Public Shared ReadOnly MDFile As String = Path.Combine(Folder, "rules", "RSWADMD.xml")
@@ -177,7 +181,8 @@ Namespace com.sap.bi.et.wad.pageobjects
 
     Public Class WebTemplate
         ''' <summary>
-        ''' Where an error lies: iPosition is "line:column:tag", iText the message.
+        ''' Where an error lies: iPosition is "line:column:tag" (line and column 1-based; the tag is
+        ''' all after the second colon, so it may carry a prefix), iText the message.
         ''' </summary>
         Public Class GotoLineEventArgs
             Inherits EventArgs
@@ -189,10 +194,10 @@ Namespace com.sap.bi.et.wad.pageobjects
             Public Key As TagKey
 
             Public Sub New(ByVal iSender As Object, ByVal iTemplate As IWebTemplate, ByVal iPosition As String, ByVal iText As String)
-                Dim lParts As String() = (iPosition & "::").Split(":"c)
+                Dim lParts As String() = (iPosition & "::").Split(New Char() {":"c}, 3)
                 Integer.TryParse(lParts(0), Row)
                 Integer.TryParse(lParts(1), Col)
-                Key = New TagKey(lParts(2))
+                Key = New TagKey(lParts(2).TrimEnd(":"c))
                 str = iText
                 CPos = -1
             End Sub
