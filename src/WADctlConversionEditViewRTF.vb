@@ -749,8 +749,9 @@ Public Class WADctlConversionEditViewRTF
     End Sub
 
     Public Sub btnXMLTest_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnXMLTest.Click
-        DoLoadText()
-        RTFParseToUpdatedTemplate()
+        ' Only text that loads as XML goes on to the parser; otherwise the error and its position
+        ' stay shown, and the text is not converted behind the person's back.
+        If DoLoadText() Then RTFParseToUpdatedTemplate()
     End Sub
 
     Private Function DoLoadText() As Boolean
