@@ -51,7 +51,6 @@ Partial Class WADdlgConversionEdit
         Me.txtPos.Size = New System.Drawing.Size(72, 20)
         Me.txtPos.TabIndex = 4
         Me.txtPos.Text = "100/10/1"
-        Me.txtPos.Visible = False
         '
         'btnDiffOutInTotal
         '

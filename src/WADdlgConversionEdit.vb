@@ -11,6 +11,10 @@ Imports com.sap.bi.et.common
 Friend Class WADdlgConversionEdit
     Inherits com.sap.bi.et.wad.ui.Forms.Form
 
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
     Protected oConverterIn As IWADConversionDetails
 
     Private WithEvents mConversionStep As IWADConversionStep
@@ -57,8 +61,8 @@ Friend Class WADdlgConversionEdit
     ''' </summary>
     Private Sub MakeDetailedForm(ByRef iFrm As FrmConversionStepDetail, ByVal iConversion As IWADConversionStep)
         iFrm = New FrmConversionStepDetail
-        ' The detail window becomes owned by this form's ParentForm, which must exist.
-        Me.ParentForm.AddOwnedForm(iFrm)
+        ' The detail window becomes owned by this dialog; a dialog has no ParentForm.
+        Me.AddOwnedForm(iFrm)
         iFrm.TheStep = iConversion
         iFrm.Show()
     End Sub
@@ -125,7 +129,9 @@ Friend Class WADdlgConversionEdit
     End Sub
 
     Private Sub rtfControl1_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles rtfControl1.TextChanged
-        ' Every edit goes straight into the step's input, even without Execute.
+        ' Every edit goes straight into the step's input, even without Execute. The designer's
+        ' text arrives before any step is set (Mono raises TextChanged without a window handle).
+        If mConversionStep Is Nothing Then Return
         mConversionStep.TextIN = rtfControl1.Text
     End Sub
 
@@ -135,7 +141,7 @@ Friend Class WADdlgConversionEdit
         ' This keeps the selection visible when the editor loses focus.
         rtfControl1.HideSelection = False
         Index2LinePos(rtfControl1.Text, rtfControl1.SelectionStart, lineNo, colNo)
-        ' The format is "(index/line/column)". txtPos starts hidden.
+        ' The format is "(index/line/column)".
         txtPos.Text = "(" & rtfControl1.SelectionStart.ToString & "/" & lineNo.ToString & "/" & colNo.ToString & ")"
     End Sub
 

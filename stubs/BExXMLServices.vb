@@ -68,7 +68,11 @@ Namespace com.sap.bi.et.common.BExXMLServices
             Me.Load(iFileName)
         End Sub
 
+        ''' <summary>
+        ''' Like BExFileServices.StringToFile, a relative name is taken below the trace root.
+        ''' </summary>
         Public Sub ToFile(ByVal iFileName As String, ByVal iIndent As Boolean)
+            iFileName = Path.Combine(com.sap.bi.et.common.BExFileServices.GetTraceDirFullRoot, iFileName)
             If iIndent Then
                 File.WriteAllText(iFileName, Me.ToIndentString)
             Else

@@ -87,22 +87,27 @@ Namespace com.sap.bi.et.common
         End Property
 
         ''' <summary>
-        ''' Creates a new folder below the trace root, named after iName, ending with a separator.
+        ''' Creates a new folder below the trace root, named after iName, and returns its path
+        ''' relative to the root, ending with a separator: the root, a separator and this path
+        ''' name the folder, and StringToFile takes file names relative to the root.
         ''' </summary>
         Public Shared Function GetUniqueTraceDir(ByVal iName As String) As String
-            Dim lBase As String = GetTraceDirFullRoot & iName & "_" & DateTime.Now.ToString("yyyyMMdd_HHmmss")
+            Dim lBase As String = iName & "_" & DateTime.Now.ToString("yyyyMMdd_HHmmss")
             Dim lDir As String = lBase
             Dim i As Integer = 1
-            While Directory.Exists(lDir)
+            While Directory.Exists(GetTraceDirFullRoot & lDir)
                 i += 1
                 lDir = lBase & "_" & i.ToString()
             End While
-            Directory.CreateDirectory(lDir)
+            Directory.CreateDirectory(GetTraceDirFullRoot & lDir)
             Return lDir & Path.DirectorySeparatorChar
         End Function
 
+        ''' <summary>
+        ''' Writes a trace file; a relative name is taken below the trace root.
+        ''' </summary>
         Public Shared Sub StringToFile(ByVal iFileName As String, ByVal iContent As String)
-            File.WriteAllText(iFileName, iContent)
+            File.WriteAllText(Path.Combine(GetTraceDirFullRoot, iFileName), iContent)
         End Sub
 
         Public Shared Sub StringToFileFN(ByVal iFileName As String, ByVal iContent As String)
