@@ -615,7 +615,7 @@ Public Class WADctlConversionEditViewRTF
             Log.Push("$ctlEditViewRTF.vb:LoadTemplateFromParsedString:368$  XMLLoad of RTFEditResult Failed")
             Log.Debug.Exception("Error:", ex)
             ' foldername is joined without a separator, so it must end with one. With Nothing, as
-            ' from DoLoadText, the file name alone is used and lands in the current directory.
+            ' from DoLoadText, the file name alone is used and lands in the trace root.
             BExFileServices.StringToFile(foldername & "xmlloadexception.txt", ex.Message)
 
             If BExTrace.TrcApp.TraceVerbose Then
