@@ -22,7 +22,7 @@ Namespace com.sap.bi.et.common.BExXMLServices
     Public Class BExXSLTArgumentList
         Inherits XsltArgumentList
 
-        Public Sub AddParam(ByVal iName As String, ByVal iValue As String)
+        Public Overloads Sub AddParam(ByVal iName As String, ByVal iValue As String)
             MyBase.AddParam(iName, "", iValue)
         End Sub
 
