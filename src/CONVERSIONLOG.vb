@@ -9,7 +9,7 @@ Public Class CONVERSIONLOG
     Inherits DataSet
 
     ''' <summary>
-    ''' Set when the conversion runs without a person to answer; InsertRoot then asks nothing.
+    ''' Read by T32T's InsertRoot: while it is set, InsertRoot shows no message box. Nothing sets it.
     ''' </summary>
     Public Shared ReadOnly FromF As Boolean
 
