@@ -51,4 +51,36 @@ Public Class J2TConversionTests
         Assert.Contains("INSERTROOT", lSteps)
     End Sub
 
+    <Fact>
+    Public Sub RerunningAStepDropsTheLogOfItAndTheStepsAfterIt()
+        Dim lConverter As New J2TConverterIn10()
+        lConverter.Silent = True
+        lConverter.TextIN = cPage
+        lConverter.Convert()
+        Dim lDetails As IWADConversionDetails = lConverter
+        Assert.NotEmpty(lConverter.DtaStepList.Select("STEPID='INSERTROOT'"))
+        lDetails.ExecuteStep(J2TConverterIn10.EnumSteps.JSPCOMMENTS)
+        Assert.NotEmpty(lConverter.DtaStepList.Select("STEPID='STEP1PREFIXES'"))
+        For Each lRow As CONVERSIONLOG.CONVERSIONSTEPRow In lConverter.DtaStepList.Rows
+            Assert.True(lRow.STEPNO < J2TConverterIn10.EnumSteps.JSPCOMMENTS OrElse lRow.STEPID = "JSPCOMMENTS", lRow.STEPID)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub AStepOutOfSequenceRunsOnlyWhenConfirmed()
+        BExTrace.TrcBatch.Level = TraceLevel.Off
+        Dim lConverter As New J2TConverterIn10()
+        lConverter.TextIN = cPage
+        Dim lDetails As IWADConversionDetails = lConverter
+        Using lModal As Modal = Modal.Closing(DialogResult.No)
+            Assert.False(lDetails.ExecuteStep(J2TConverterIn10.EnumSteps.JSPCOMMENTS))
+            Assert.Single(lModal.Seen)
+        End Using
+        Assert.Equal(IWADConversion.EnumState.Initial, lDetails.ConvStep(J2TConverterIn10.EnumSteps.JSPCOMMENTS).State)
+        Using lModal As Modal = Modal.Closing(DialogResult.Yes)
+            Assert.True(lDetails.ExecuteStep(J2TConverterIn10.EnumSteps.JSPCOMMENTS))
+        End Using
+        Assert.Contains("bi:jspcomment", lConverter.TextOut)
+    End Sub
+
 End Class
