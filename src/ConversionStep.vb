@@ -59,6 +59,24 @@ Partial Friend MustInherit Class ConversionStep
 
     Friend MustOverride Function Execute() As Boolean Implements IWADConversionStep.Execute
 
+    ''' <summary>
+    ''' The interactive parse of the parse steps: a person fixes the input in frmConversionParse.
+    ''' Returns the template that Continue loaded, whose text becomes the output, or Nothing after
+    ''' Abort, which aborts the step.
+    ''' </summary>
+    Protected Function ExecuteManualAssistance(ByRef ioPane As frmConversionParse) As BExXMLServices.BExXMLDoc
+        ResetList()
+        Dim lTemplate As BExXMLServices.BExXMLDoc = frmConversionParse.ManualAssistance(oTextIn, ioPane)
+        If lTemplate Is Nothing Then
+            oTextOut = ""
+            oState = IWADConversion.EnumState.Aborted
+        Else
+            oTextOut = lTemplate.ToIndentString
+            oState = IWADConversion.EnumState.Executed
+        End If
+        Return lTemplate
+    End Function
+
     Friend ReadOnly Property StepText() As String Implements IWADConversionStep.StepText
         Get
             Return oStepText

@@ -70,17 +70,15 @@ Namespace com.sap.bi.et.common.BExDiffViewer
         ''' result and the edited text that the text before them lacks.
         ''' </summary>
         Public Sub Diff()
+            For Each lBox As RichTextBox In New RichTextBox() {mOrig, mParse, mEdit}
+                lBox.SelectAll()
+                lBox.SelectionBackColor = lBox.BackColor
+            Next
             Mark(mOrig, mParse)
-            Mark(Nothing, mEdit)
             Mark(mParse, mEdit)
         End Sub
 
         Private Shared Sub Mark(ByVal iOld As RichTextBox, ByVal iNew As RichTextBox)
-            If iOld Is Nothing Then
-                iNew.SelectAll()
-                iNew.SelectionBackColor = iNew.BackColor
-                Return
-            End If
             Dim lResult As Model.DiffResult = Differ.Instance.CreateLineDiffs(iOld.Text, iNew.Text, False)
             For Each lBlock As Model.DiffBlock In lResult.DiffBlocks
                 MarkLines(iOld, lBlock.DeleteStartA, lBlock.DeleteCountA)

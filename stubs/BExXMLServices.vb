@@ -72,12 +72,7 @@ Namespace com.sap.bi.et.common.BExXMLServices
         ''' Like BExFileServices.StringToFile, a relative name is taken below the trace root.
         ''' </summary>
         Public Sub ToFile(ByVal iFileName As String, ByVal iIndent As Boolean)
-            iFileName = Path.Combine(com.sap.bi.et.common.BExFileServices.GetTraceDirFullRoot, iFileName)
-            If iIndent Then
-                File.WriteAllText(iFileName, Me.ToIndentString)
-            Else
-                Me.Save(iFileName)
-            End If
+            com.sap.bi.et.common.BExFileServices.StringToFile(iFileName, If(iIndent, Me.ToIndentString, Me.OuterXml))
         End Sub
 
         ''' <summary>

@@ -1,5 +1,3 @@
-Imports com.sap.bi.et.common.BExXMLServices
-
 Namespace J2T
     Partial Friend Class ConversionStepPARSEJSPDOC
 
@@ -8,16 +6,8 @@ Namespace J2T
         ''' template the output and XDocOut; Abort aborts the step.
         ''' </summary>
         Friend Function ExecuteVisual() As Boolean
-            ResetList()
-            oXDocOut = frmConversionParse.ManualAssistance(oTextIn, ocxConversionPane)
-            If oXDocOut Is Nothing Then
-                oTextOut = ""
-                oState = IWADConversion.EnumState.Aborted
-                Return False
-            End If
-            oTextOut = oXDocOut.ToIndentString
-            oState = IWADConversion.EnumState.Executed
-            Return True
+            oXDocOut = ExecuteManualAssistance(ocxConversionPane)
+            Return oXDocOut IsNot Nothing
         End Function
 
     End Class

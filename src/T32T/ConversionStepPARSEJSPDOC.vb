@@ -55,17 +55,8 @@ Namespace T32T
 		''' the template the output; Abort aborts the step.
 		''' </summary>
 		Friend Function ExecuteVisual() As Boolean
-			Me.ResetList()
-			Dim lTemplate As BExXMLServices.BExXMLDoc = frmConversionParse.ManualAssistance(oTextIn, ocxConversionPane)
 			Me.oXDocOut = Nothing
-			If lTemplate Is Nothing Then
-				oTextOut = ""
-				Me.oState = IWADConversion.EnumState.Aborted
-				Return False
-			End If
-			oTextOut = lTemplate.ToIndentString
-			Me.oState = IWADConversion.EnumState.Executed
-			Return True
+			Return Me.ExecuteManualAssistance(ocxConversionPane) IsNot Nothing
 		End Function
 		
 		Public ReadOnly Property XDocOut() As BExXMLServices.BExXMLDoc
