@@ -5,7 +5,6 @@ Imports com.sap.bi.et.wad.conv
 ''' Does the host program's part: creates the library's converters and dialogs on an input file
 ''' and shows them.
 '''   jsp FILE   the JSP import wizard on the page
-'''   settings   the conversion settings control
 '''   t3x FILE   the 3.x template conversion controls on the template
 ''' </summary>
 Module Program
@@ -18,13 +17,6 @@ Module Program
                 lDialog.ConverterIn10 = New J2T.J2TConverterIn10()
                 lDialog.TextIn = File.ReadAllText(iArgs(1))
                 Application.Run(lDialog)
-            Case "settings"
-                Dim lForm As New Form()
-                lForm.Text = "Conversion settings"
-                Dim lSettings As New WADctlConversionSetting()
-                lSettings.Dock = DockStyle.Fill
-                lForm.Controls.Add(lSettings)
-                Application.Run(lForm)
             Case "t3x"
                 Dim lConverter As New T32T.T32TConverterIn10()
                 Dim lForm As New Form()
@@ -42,7 +34,7 @@ Module Program
                 AddHandler lForm.Shown, Sub() lShort.Execute()
                 Application.Run(lForm)
             Case Else
-                Console.WriteLine("usage: example jsp FILE | settings | t3x FILE")
+                Console.WriteLine("usage: example jsp FILE | t3x FILE")
         End Select
     End Sub
 

@@ -66,18 +66,20 @@ Public Class CtlWadConversionShort
         iFrm.Show()        
     End Sub
 
-    Private Sub btnEXEC_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnEXECParse.Click
+    Friend Sub btnEXEC_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnEXECParse.Click
         'execute all steps
         Dim theOK As Boolean = True
         ConverterIn10.TraceSW.Level = TraceLevel.Off
         ' Steps 0 to 30 run in order. Once a step fails, theOK stays False and no later step is
         ' executed.
         For lc As Integer = 0 To 30
+            If theOK Then mLastNo = lc
             If theOK Then theOK = theOK And ConverterIn10.ExecuteStep(lc)
             ' DoEvents keeps the UI responsive between steps.
             System.Windows.Forms.Application.DoEvents()
         Next
         FillTagLibDD()
+        If theOK Then mLastNo = J2TConverterIn10.EnumSteps.PARSEJSPDOC
         If theOK Then
             ConverterIn10.RaiseStatusBar("Template Conversion successfull")
             ' Exit becomes visible only when every step succeeded.
@@ -106,6 +108,13 @@ Public Class CtlWadConversionShort
     End Sub
     Private Sub btnDiffXML_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnDiffXML.Click
         Me.ShowDiffViewer()
+    End Sub
+
+    Private Sub btnDetailedRun_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnDetailedRun.Click
+        ' mLastNo is the step at which the last run stopped; before any run there is none.
+        If mLastNo < 0 Then Exit Sub
+        Dim lFrm As FrmConversionStepDetail = Nothing
+        MakeDetailedForm(lFrm, ConverterIn10.ConvStep(mLastNo))
     End Sub
 
     Private Sub btnExit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnExit.Click

@@ -83,6 +83,32 @@ Partial Public Class WADdlgConversionIn
 
     End Sub
 
+    Private Sub mnuSettings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSettings.Click
+        Dim lForm As New com.sap.bi.et.wad.ui.Forms.Form
+        Dim lSettings As New WADctlConversionSetting
+        lForm.Text = Me.mnuSettings.Text
+        lForm.ClientSize = lSettings.Size
+        lSettings.Dock = DockStyle.Fill
+        lForm.Controls.Add(lSettings)
+        com.sap.bi.et.wad.wadconst.WADDialogStarter.ShowDialog(lForm, Me, Nothing, Nothing)
+    End Sub
+
+#End Region
+
+#Region " Button event handlers"
+    Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
+        Me.DialogResult = Windows.Forms.DialogResult.Cancel
+        Me.Close()
+    End Sub
+
+    Private Sub btnExecute_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExecute.Click
+        Me.ctlShort.btnEXEC_Click(sender, e)
+    End Sub
+
+    Private Sub btnOpen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOpen.Click
+        Dim lDialog As New OpenFileDialog
+        If lDialog.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then Me.TextIn = System.IO.File.ReadAllText(lDialog.FileName)
+    End Sub
 #End Region
 
     Private Sub MenuItem2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuVerbose.Click

@@ -66,16 +66,19 @@ Namespace com.sap.bi.et.common.BExDiffViewer
         End Property
 
         ''' <summary>
-        ''' Marks in red the lines of the original that the result lacks, and the lines of the
+        ''' Colors red the lines of the original that the result lacks, and the lines of the
         ''' result and the edited text that the text before them lacks.
         ''' </summary>
         Public Sub Diff()
             For Each lBox As RichTextBox In New RichTextBox() {mOrig, mParse, mEdit}
                 lBox.SelectAll()
-                lBox.SelectionBackColor = lBox.BackColor
+                lBox.SelectionColor = lBox.ForeColor
             Next
             Mark(mOrig, mParse)
             Mark(mParse, mEdit)
+            For Each lBox As RichTextBox In New RichTextBox() {mOrig, mParse, mEdit}
+                lBox.Select(0, 0)
+            Next
         End Sub
 
         Private Shared Sub Mark(ByVal iOld As RichTextBox, ByVal iNew As RichTextBox)
@@ -84,14 +87,13 @@ Namespace com.sap.bi.et.common.BExDiffViewer
                 MarkLines(iOld, lBlock.DeleteStartA, lBlock.DeleteCountA)
                 MarkLines(iNew, lBlock.InsertStartB, lBlock.InsertCountB)
             Next
-            iNew.Select(0, 0)
         End Sub
 
         Private Shared Sub MarkLines(ByVal iBox As RichTextBox, ByVal iFirst As Integer, ByVal iCount As Integer)
             For i As Integer = iFirst To iFirst + iCount - 1
                 If i < iBox.Lines.Length Then
                     iBox.Select(iBox.GetFirstCharIndexFromLine(i), iBox.Lines(i).Length)
-                    iBox.SelectionBackColor = Color.LightCoral
+                    iBox.SelectionColor = Color.Red
                 End If
             Next
         End Sub

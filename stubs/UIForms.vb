@@ -77,6 +77,15 @@ Namespace com.sap.bi.et.wad.ui.Forms
 
     Public Class DataGrid
         Inherits System.Windows.Forms.DataGrid
+
+        ''' <summary>
+        ''' Mono's grid starts editing its current cell when it takes the focus, and fails when
+        ''' the list has no row; an empty grid takes the focus without editing.
+        ''' </summary>
+        Protected Overrides Sub OnEnter(ByVal e As EventArgs)
+            If ListManager IsNot Nothing AndAlso ListManager.Count = 0 Then Return
+            MyBase.OnEnter(e)
+        End Sub
     End Class
 
     Public Class Splitter

@@ -7,7 +7,7 @@ Namespace com.sap.bi.et.wad
 
     Public Class Message
         Public Shared Function MsgBox(ByVal iPrompt As String, Optional ByVal iStyle As MsgBoxStyle = MsgBoxStyle.OkOnly, Optional ByVal iTitle As String = Nothing) As MsgBoxResult
-            Return Interaction.MsgBox(iPrompt, iStyle, iTitle)
+            Return Interaction.MsgBox(iPrompt, iStyle, If(iTitle, Application.ProductName))
         End Function
     End Class
 

@@ -177,4 +177,21 @@ Public Class ConversionControlsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub TheDetailOfAStepWithoutLogRowsShowsItsTexts()
+        BExTrace.TrcBatch.Level = TraceLevel.Error
+        Dim lConverter As New T32TConverterIn10()
+        lConverter.TextIN = cSmall
+        lConverter.Convert()
+        Using lDetail As New FrmConversionStepDetail()
+            lDetail.TheStep = lConverter.ConvStep(2)
+            lDetail.Show()
+            Application.DoEvents()
+            Assert.Equal(0, CType(lDetail.dtgSteps.DataSource, Data.DataView).Count)
+            Assert.StartsWith("Step 2 ", lDetail.Text)
+            Assert.Equal(lConverter.ConvStep(2).TextOut, lDetail.rtfOUTPUT.Text)
+            Assert.NotEqual("", lDetail.rtfINPUT.Text)
+        End Using
+    End Sub
+
 End Class

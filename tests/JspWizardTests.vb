@@ -32,13 +32,36 @@ Public Class JspWizardTests
     End Sub
 
     <Fact>
-    Public Sub TheSettingsControlSelectsTheDefaultStyles()
-        Using lForm As New Form()
-            Dim lSettings As New WADctlConversionSetting()
-            lForm.Controls.Add(lSettings)
-            lForm.Show()
+    Public Sub TheWizardsButtonsAndSettingsMenuWork()
+        Dim lConverter As New J2TConverterIn10()
+        Using lDialog As New WADdlgConversionIn()
+            lDialog.ConverterIn10 = lConverter
+            lDialog.TextIn = J2TConversionTests.cPage
+            lDialog.Show()
+            Using lModal As Modal = Modal.Closing(DialogResult.Yes)
+                Find(Of Button)(lDialog, "btnExecute").PerformClick()
+            End Using
+            Assert.Equal("bi:bisp", lConverter.XDocOut.DocumentElement.Name)
+
+            ' Detailed Log shows the step at which the run stopped: the parse step.
+            Find(Of Button)(lDialog, "btnDetailedRun").PerformClick()
+            Using lDetail As FrmConversionStepDetail = lDialog.OwnedForms.OfType(Of FrmConversionStepDetail)().Single()
+                Assert.Equal("Step 7 PARSEJSPDOC", lDetail.Text)
+            End Using
+
+            Dim lSettings As WADctlConversionSetting = Nothing
+            Using lModal As New Modal(Sub(f)
+                                          lSettings = f.Controls.OfType(Of WADctlConversionSetting)().Single()
+                                          f.Close()
+                                      End Sub)
+                lDialog.Menu.MenuItems(0).MenuItems(1).PerformClick()
+            End Using
             Assert.Equal(0, Find(Of ComboBox)(lSettings, "cmbJAVACODESTYLE").SelectedIndex)
             Assert.Equal(1, Find(Of ComboBox)(lSettings, "cmbJAVACOMMENTSTYLE").SelectedIndex)
+
+            Find(Of Button)(lDialog, "btnCancel").PerformClick()
+            Assert.Equal(DialogResult.Cancel, lDialog.DialogResult)
+            Assert.False(lDialog.Visible)
         End Using
     End Sub
 
