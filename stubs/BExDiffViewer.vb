@@ -65,11 +65,16 @@ Namespace com.sap.bi.et.common.BExDiffViewer
             End Set
         End Property
 
+        Private mDiffAsked As Boolean
+
         ''' <summary>
         ''' Colors red the lines of the original that the result lacks, and the lines of the
-        ''' result and the edited text that the text before them lacks.
+        ''' result and the edited text that the text before them lacks. Mono's text boxes drop
+        ''' colors set before their window exists, so until then the marking waits for Shown.
         ''' </summary>
         Public Sub Diff()
+            mDiffAsked = True
+            If Not mOrig.IsHandleCreated Then Return
             For Each lBox As RichTextBox In New RichTextBox() {mOrig, mParse, mEdit}
                 lBox.SelectAll()
                 lBox.SelectionColor = lBox.ForeColor
@@ -79,6 +84,11 @@ Namespace com.sap.bi.et.common.BExDiffViewer
             For Each lBox As RichTextBox In New RichTextBox() {mOrig, mParse, mEdit}
                 lBox.Select(0, 0)
             Next
+        End Sub
+
+        Protected Overrides Sub OnShown(ByVal e As EventArgs)
+            MyBase.OnShown(e)
+            If mDiffAsked Then Diff()
         End Sub
 
         Private Shared Sub Mark(ByVal iOld As RichTextBox, ByVal iNew As RichTextBox)
