@@ -148,18 +148,7 @@ Public Class WADctlConversionInVerbose
     End Sub
 
     Private Sub ShowDiffViewer(ByVal imSTE As IWADConversionStep)
-
-        If imSTE Is Nothing Then
-            Return
-        End If
-        Dim ofrmDiffViewer As New com.sap.bi.et.common.BExDiffViewer.frmDiff
-        ofrmDiffViewer.Text = imSTE.StepID
-        ' The diff shows the converter's original input, this step's output and this step's input.
-        ofrmDiffViewer.TextOrig = Me.oConverterIn10.TextIN
-        ofrmDiffViewer.TextParse = imSTE.TextOut
-        ofrmDiffViewer.TextEdit = imSTE.TextIN
-        ofrmDiffViewer.Diff()
-        com.sap.bi.et.wad.wadconst.WADDialogStarter.ShowDialog(ofrmDiffViewer, Nothing, Nothing, Nothing)
+        WADctlConversionLineVerbose.ShowDiffViewer(Me.oConverterIn10, imSTE)
     End Sub
 
     Private Sub btnReset_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReset.Click

@@ -104,10 +104,10 @@ Friend Class WADctlConversionLineVerbose
     End Sub
 
     Private Sub btnDiffJSPTaglib_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDiffOutInStage.Click
-        ShowDiffViewer(mConversionStep)
+        ShowDiffViewer(Me.oConverterIn, mConversionStep)
     End Sub
 
-    Private Sub ShowDiffViewer(ByVal imSTE As IWADConversionStep)
+    Friend Shared Sub ShowDiffViewer(ByVal iConverterIn As IWADConversionDetails, ByVal imSTE As IWADConversionStep)
 
         If imSTE Is Nothing Then
             Return
@@ -115,7 +115,7 @@ Friend Class WADctlConversionLineVerbose
         Dim ofrmDiffViewer As New BExDiffViewer.frmDiff
         ofrmDiffViewer.Text = imSTE.StepID
         ' The diff shows the converter's original input, this step's output and this step's input.
-        ofrmDiffViewer.TextOrig = Me.oConverterIn.TextIN
+        ofrmDiffViewer.TextOrig = iConverterIn.TextIN
         ofrmDiffViewer.TextParse = imSTE.TextOut
         ofrmDiffViewer.TextEdit = imSTE.TextIN
         ofrmDiffViewer.Diff()
