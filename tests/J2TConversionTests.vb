@@ -83,4 +83,21 @@ Public Class J2TConversionTests
         Assert.Contains("bi:jspcomment", lConverter.TextOut)
     End Sub
 
+    Private Const cBi As String = "<%@ taglib uri=""bitld"" prefix=""bi"" %>" & vbCrLf
+
+    Private Shared Function Converted(ByVal iPage As String) As XmlDocument
+        Dim lConverter As New J2TConverterIn10()
+        lConverter.TextIN = iPage
+        lConverter.Convert()
+        Dim lDoc As New XmlDocument()
+        lDoc.LoadXml(lConverter.TextOut)
+        Return lDoc
+    End Function
+
+    <Fact>
+    Public Sub AnUnquotedScriptAttributeKeepsTheOtherAttributes()
+        Dim lDoc As XmlDocument = Converted(cBi & "<div class=<%= style %> id=""d"">text</div>")
+        Assert.Equal("d", CType(lDoc.SelectSingleNode("//div"), XmlElement).GetAttribute("id"))
+    End Sub
+
 End Class

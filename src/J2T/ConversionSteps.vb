@@ -55,7 +55,7 @@ Namespace J2T
             ' quotes.
             lStep = DoRegEx(lStep, _
                 "(\s*)([A-Z0-9a-z]+)=<%((.(?!%>))*.?)%>(\s*(([^>](?!%>))*))>", _
-                "$1$4>" & _
+                "$1$5>" & _
                 "<bi:jspattribute style=""noquotes"" name=""$2"">" & _
                 "<%$3%>" & _
                 "</bi:jspattribute>")
