@@ -100,4 +100,10 @@ Public Class J2TConversionTests
         Assert.Equal("d", CType(lDoc.SelectSingleNode("//div"), XmlElement).GetAttribute("id"))
     End Sub
 
+    <Fact>
+    Public Sub ARootThatDeclaresAPrefixGetsNoSecondDeclaration()
+        Dim lDoc As XmlDocument = Converted("<bi:bisp xmlns:bi=""http://xml.sap.com/2005/01/bi/wad/bisp"">" & vbCrLf & cBi & "<bi:item name=""x""/></bi:bisp>")
+        Assert.Equal("bi:bisp", lDoc.DocumentElement.Name)
+    End Sub
+
 End Class

@@ -308,8 +308,6 @@ Namespace J2T
                     'check whether correct namespace string
                     If lm.Groups(1).Value <> lName Then
                         Message.MsgBox("Warning, nonmatching Namespace: Source: " & lm.Groups(1).Value & " <> " & lName, MsgBoxStyle.OkOnly, Nothing)
-                    Else
-                        lSearchPat &= " " & lInsert
                     End If
                 Else
                     lSearchPat &= " " & lInsert
