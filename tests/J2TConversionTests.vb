@@ -106,4 +106,10 @@ Public Class J2TConversionTests
         Assert.Equal("bi:bisp", lDoc.DocumentElement.Name)
     End Sub
 
+    <Fact>
+    Public Sub ATaglibWithThePrefixFirstIsDeclared()
+        Dim lDoc As XmlDocument = Converted(cBi & "<%@ taglib prefix=""c"" uri=""ctld"" %>" & vbCrLf & "<c:out value=""x""/>")
+        Assert.Equal("urn:jsptld:ctld", lDoc.SelectSingleNode("//*[local-name()='out']").NamespaceURI)
+    End Sub
+
 End Class

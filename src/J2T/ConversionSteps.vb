@@ -177,8 +177,8 @@ Namespace J2T
 
             End While
 
-            ' Form with prefix before the taglib uri; here group 1 is the prefix.
-            lpat = "<%@\s*prefix=[""']([^""']*)[""']\s+taglib\s+uri=[""']([^""']*)[""'].* %>"
+            ' Form with prefix before uri; here group 1 is the prefix.
+            lpat = "<%@\s*taglib\s+prefix=[""']([^""']*)[""']\s+uri=[""']([^""']*)[""'].* %>"
             lreg = New Regex(lpat, RegexOptions.IgnoreCase)
             liMatch = lreg.Match(oTextIn)
 
