@@ -112,4 +112,10 @@ Public Class J2TConversionTests
         Assert.Equal("urn:jsptld:ctld", lDoc.SelectSingleNode("//*[local-name()='out']").NamespaceURI)
     End Sub
 
+    <Fact>
+    Public Sub ATaglibClosedWithoutASpaceIsDeclared()
+        Dim lDoc As XmlDocument = Converted("<%@ taglib uri=""bitld"" prefix=""bi""%>" & vbCrLf & "<bi:item name=""x""/>")
+        Assert.Equal("bi:bisp", lDoc.DocumentElement.Name)
+    End Sub
+
 End Class

@@ -152,9 +152,8 @@ Namespace J2T
             'get all prefixes
             Dim lpat As String
 
-            ' Group 1 is the uri, group 2 the prefix. '.* %>' needs a space before '%>', so <%@
-            ' taglib uri="u" prefix="p"%> is not matched.
-            lpat = "<%@\s*taglib\s+uri=[""']([^""']*)[""']\s+prefix=[""']([^""']*)[""'].* %>"
+            ' Group 1 is the uri, group 2 the prefix.
+            lpat = "<%@\s*taglib\s+uri=[""']([^""']*)[""']\s+prefix=[""']([^""']*)[""'].*%>"
             Dim lreg As New Regex(lpat, RegexOptions.IgnoreCase)
             Dim liMatch As Match = lreg.Match(oTextIn)
 
@@ -178,7 +177,7 @@ Namespace J2T
             End While
 
             ' Form with prefix before uri; here group 1 is the prefix.
-            lpat = "<%@\s*taglib\s+prefix=[""']([^""']*)[""']\s+uri=[""']([^""']*)[""'].* %>"
+            lpat = "<%@\s*taglib\s+prefix=[""']([^""']*)[""']\s+uri=[""']([^""']*)[""'].*%>"
             lreg = New Regex(lpat, RegexOptions.IgnoreCase)
             liMatch = lreg.Match(oTextIn)
 
