@@ -101,6 +101,13 @@ Public Class J2TConversionTests
     End Sub
 
     <Fact>
+    Public Sub ADeclarationEndsAtItsOwnClose()
+        Dim lDoc As XmlDocument = Converted(cBi & "<p><%! int a; %><% b(); %></p>")
+        Assert.Equal(" int a; ", lDoc.SelectSingleNode("//*[local-name()='declaration']/@content").Value)
+        Assert.NotNull(lDoc.SelectSingleNode("//*[local-name()='scriplet']"))
+    End Sub
+
+    <Fact>
     Public Sub ARootThatDeclaresAPrefixGetsNoSecondDeclaration()
         Dim lDoc As XmlDocument = Converted("<bi:bisp xmlns:bi=""http://xml.sap.com/2005/01/bi/wad/bisp"">" & vbCrLf & cBi & "<bi:item name=""x""/></bi:bisp>")
         Assert.Equal("bi:bisp", lDoc.DocumentElement.Name)

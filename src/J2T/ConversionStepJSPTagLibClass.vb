@@ -184,7 +184,7 @@ Namespace J2T
             'java removed <%!Teststatic%>
             '<jsp:declaration contents="Teststatic"/>
 
-            lPat = "<%!(.*(?=%>))%>"
+            lPat = "<%!(.*?(?=%>))%>"
             lText = DoRegExScripting(lText, lPat, "jsp:declaration")
 
             ' Expression: <%="expres"%>
