@@ -37,6 +37,14 @@ Public Class OutputConversionTests
     End Sub
 
     <Fact>
+    Public Sub T2JSP11EntityMapStepReportsItsSuccess()
+        Dim lDetails As IWADConversionDetails = New T2JSP11.T2JSP11ConverterOut10()
+        Dim lStep As IWADConversionStep = lDetails.ConvStep(T2JSP11.T2JSP11ConverterOut10.EnumSteps.ENTITYMAP)
+        lStep.TextIN = cTemplate
+        Assert.True(lStep.Execute())
+    End Sub
+
+    <Fact>
     Public Sub NotImplementedConversionFailsAfterItsMessage()
         Dim lOut As String = "before"
         Using lModal As Modal = Modal.Closing(DialogResult.OK)

@@ -102,6 +102,7 @@ Namespace T2JSP11
 
             oTextOut = lText
             oState = IWADConversion.EnumState.Executed
+            lret = True
             Return lret
 
         End Function
