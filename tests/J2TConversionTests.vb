@@ -125,4 +125,14 @@ Public Class J2TConversionTests
         Assert.Equal("bi:bisp", lDoc.DocumentElement.Name)
     End Sub
 
+    <Fact>
+    Public Sub EachStepReportsItsSuccess()
+        Dim lDetails As IWADConversionDetails = New J2TConverterIn10()
+        For lNo As Integer = J2TConverterIn10.EnumSteps.JSPTAGLIB To J2TConverterIn10.EnumSteps.INSERTROOT
+            Dim lStep As IWADConversionStep = lDetails.ConvStep(lNo)
+            lStep.TextIN = cPage
+            Assert.True(lStep.Execute(), lStep.StepID)
+        Next
+    End Sub
+
 End Class

@@ -72,6 +72,7 @@ Namespace J2T
 
             oTextOut = lText
             oState = IWADConversion.EnumState.Executed
+            lret = True
             Return lret
 
         End Function
@@ -207,6 +208,7 @@ Namespace J2T
 
             oTextOut = lText
             oState = IWADConversion.EnumState.Executed
+            lret = True
             Return lret
 
         End Function

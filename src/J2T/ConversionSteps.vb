@@ -28,8 +28,8 @@ Namespace J2T
         End Sub 'New
 
         ''' <summary>
-        ''' Success is reported through State = Executed, which ExecuteStep reads; the Boolean
-        ''' result is not set here or in the other steps.
+        ''' Success is reported through State = Executed, which ExecuteStep reads, and through
+        ''' the Boolean result.
         ''' </summary>
         Friend Overrides Function Execute() As Boolean
             ResetList()
@@ -63,6 +63,7 @@ Namespace J2T
             oTextOut = lStep
 
             oState = IWADConversion.EnumState.Executed
+            Return True
 
         End Function 'Execute
 
@@ -324,6 +325,7 @@ Namespace J2T
             Me.RecordStep(oTraceSW, IWADConversionStep.EnumStepState.OK, String.Concat("Namespaces inserted: ", lSearchPat), lMatch.Index, lcLine, lcPos, lMatch.Length, lPrior, lStep, lMatch.Value)
             Me.oTextOut = lStep
             Me.oState = IWADConversion.EnumState.Executed
+            Return True
 
         End Function 'Execute
 
@@ -361,6 +363,7 @@ Namespace J2T
             oTextOut = lStep
 
             oState = IWADConversion.EnumState.Executed
+            Return True
 
         End Function 'Execute
 
