@@ -42,31 +42,31 @@ Namespace J2T
 
             '     <%@tagpagelanguage="javascript"%>
 
-            lPat = "<%@\s*tag\s(.*)(?=%>)%>"
+            lPat = "<%@\s*tag\s(.*?)(?=%>)%>"
             ' The tag pattern needs whitespace right after "tag", so <%@ taglib ... %> is not
-            ' caught here and is left for the taglib rewrite at the end. In every pattern .* is
-            ' greedy and does not cross a line break, so the captured attributes run to the last
+            ' caught here and is left for the taglib rewrite at the end. In every pattern .*? is
+            ' lazy and does not cross a line break, so the captured attributes run to the first
             ' %> on the same line.
             lRep = "<jsp:directive.tag $1 />"
             lText = DoRegEx(lText, lPat, lRep)
 
-            lPat = "<%@\s*attribute\s+(.*)(?=%>)%>"
+            lPat = "<%@\s*attribute\s+(.*?)(?=%>)%>"
             lRep = "<jsp:directive.attribute $1 />"
             lText = DoRegEx(lText, lPat, lRep)
 
-            lPat = "<%@\s*variable\s+(.*)(?=%>)%>"
+            lPat = "<%@\s*variable\s+(.*?)(?=%>)%>"
             lRep = "<jsp:directive.variable $1 />"
             lText = DoRegEx(lText, lPat, lRep)
 
-            lPat = "<%@\s*page\s+(.*)(?=%>)%>"
+            lPat = "<%@\s*page\s+(.*?)(?=%>)%>"
             lRep = "<jsp:directive.page $1 />"
             lText = DoRegEx(lText, lPat, lRep)
 
-            lPat = "<%@\s*include\s+(.*)(?=%>)%>"
+            lPat = "<%@\s*include\s+(.*?)(?=%>)%>"
             lRep = "<jsp:directive.include $1 />"
             lText = DoRegEx(lText, lPat, lRep)
 
-            lPat = "<%@\s*taglib\s+(.*)(?=%>)%>"
+            lPat = "<%@\s*taglib\s+(.*?)(?=%>)%>"
             lRep = "<jsp:directive.taglib $1 />"
             lText = DoRegEx(lText, lPat, lRep)
 
