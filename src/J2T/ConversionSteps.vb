@@ -357,7 +357,7 @@ Namespace J2T
             Const cRepat As String = "<bi:jspcomment content=""HTMLENCODE($1)"" />"
 
             lStep = DoRegExComment(lStep, _
-                "<%--(.*)(?=--%>)--%>", _
+                "<%--(.*?)(?=--%>)--%>", _
                 cRepat)
 
             oTextOut = lStep
