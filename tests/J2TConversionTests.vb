@@ -83,4 +83,56 @@ Public Class J2TConversionTests
         Assert.Contains("bi:jspcomment", lConverter.TextOut)
     End Sub
 
+    Private Const cBi As String = "<%@ taglib uri=""bitld"" prefix=""bi"" %>" & vbCrLf
+
+    Private Shared Function Converted(ByVal iPage As String) As XmlDocument
+        Dim lConverter As New J2TConverterIn10()
+        lConverter.TextIN = iPage
+        lConverter.Convert()
+        Dim lDoc As New XmlDocument()
+        lDoc.LoadXml(lConverter.TextOut)
+        Return lDoc
+    End Function
+
+    <Fact>
+    Public Sub AnUnquotedScriptAttributeKeepsTheOtherAttributes()
+        Dim lDoc As XmlDocument = Converted(cBi & "<div class=<%= style %> id=""d"">text</div>")
+        Assert.Equal("d", CType(lDoc.SelectSingleNode("//div"), XmlElement).GetAttribute("id"))
+    End Sub
+
+    <Fact>
+    Public Sub ADeclarationEndsAtItsOwnClose()
+        Dim lDoc As XmlDocument = Converted(cBi & "<p><%! int a; %><% b(); %></p>")
+        Assert.Equal(" int a; ", lDoc.SelectSingleNode("//*[local-name()='declaration']/@content").Value)
+        Assert.NotNull(lDoc.SelectSingleNode("//*[local-name()='scriplet']"))
+    End Sub
+
+    <Fact>
+    Public Sub ARootThatDeclaresAPrefixGetsNoSecondDeclaration()
+        Dim lDoc As XmlDocument = Converted("<bi:bisp xmlns:bi=""http://xml.sap.com/2005/01/bi/wad/bisp"">" & vbCrLf & cBi & "<bi:item name=""x""/></bi:bisp>")
+        Assert.Equal("bi:bisp", lDoc.DocumentElement.Name)
+    End Sub
+
+    <Fact>
+    Public Sub ATaglibWithThePrefixFirstIsDeclared()
+        Dim lDoc As XmlDocument = Converted(cBi & "<%@ taglib prefix=""c"" uri=""ctld"" %>" & vbCrLf & "<c:out value=""x""/>")
+        Assert.Equal("urn:jsptld:ctld", lDoc.SelectSingleNode("//*[local-name()='out']").NamespaceURI)
+    End Sub
+
+    <Fact>
+    Public Sub ATaglibClosedWithoutASpaceIsDeclared()
+        Dim lDoc As XmlDocument = Converted("<%@ taglib uri=""bitld"" prefix=""bi""%>" & vbCrLf & "<bi:item name=""x""/>")
+        Assert.Equal("bi:bisp", lDoc.DocumentElement.Name)
+    End Sub
+
+    <Fact>
+    Public Sub EachStepReportsItsSuccess()
+        Dim lDetails As IWADConversionDetails = New J2TConverterIn10()
+        For lNo As Integer = J2TConverterIn10.EnumSteps.JSPTAGLIB To J2TConverterIn10.EnumSteps.INSERTROOT
+            Dim lStep As IWADConversionStep = lDetails.ConvStep(lNo)
+            lStep.TextIN = cPage
+            Assert.True(lStep.Execute(), lStep.StepID)
+        Next
+    End Sub
+
 End Class

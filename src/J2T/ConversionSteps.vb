@@ -28,8 +28,8 @@ Namespace J2T
         End Sub 'New
 
         ''' <summary>
-        ''' Success is reported through State = Executed, which ExecuteStep reads; the Boolean
-        ''' result is not set here or in the other steps.
+        ''' Success is reported through State = Executed, which ExecuteStep reads, and through
+        ''' the Boolean result.
         ''' </summary>
         Friend Overrides Function Execute() As Boolean
             ResetList()
@@ -55,7 +55,7 @@ Namespace J2T
             ' quotes.
             lStep = DoRegEx(lStep, _
                 "(\s*)([A-Z0-9a-z]+)=<%((.(?!%>))*.?)%>(\s*(([^>](?!%>))*))>", _
-                "$1$4>" & _
+                "$1$5>" & _
                 "<bi:jspattribute style=""noquotes"" name=""$2"">" & _
                 "<%$3%>" & _
                 "</bi:jspattribute>")
@@ -63,6 +63,7 @@ Namespace J2T
             oTextOut = lStep
 
             oState = IWADConversion.EnumState.Executed
+            Return True
 
         End Function 'Execute
 
@@ -152,9 +153,8 @@ Namespace J2T
             'get all prefixes
             Dim lpat As String
 
-            ' Group 1 is the uri, group 2 the prefix. '.* %>' needs a space before '%>', so <%@
-            ' taglib uri="u" prefix="p"%> is not matched.
-            lpat = "<%@\s*taglib\s+uri=[""']([^""']*)[""']\s+prefix=[""']([^""']*)[""'].* %>"
+            ' Group 1 is the uri, group 2 the prefix.
+            lpat = "<%@\s*taglib\s+uri=[""']([^""']*)[""']\s+prefix=[""']([^""']*)[""'].*%>"
             Dim lreg As New Regex(lpat, RegexOptions.IgnoreCase)
             Dim liMatch As Match = lreg.Match(oTextIn)
 
@@ -177,8 +177,8 @@ Namespace J2T
 
             End While
 
-            ' Form with prefix before the taglib uri; here group 1 is the prefix.
-            lpat = "<%@\s*prefix=[""']([^""']*)[""']\s+taglib\s+uri=[""']([^""']*)[""'].* %>"
+            ' Form with prefix before uri; here group 1 is the prefix.
+            lpat = "<%@\s*taglib\s+prefix=[""']([^""']*)[""']\s+uri=[""']([^""']*)[""'].*%>"
             lreg = New Regex(lpat, RegexOptions.IgnoreCase)
             liMatch = lreg.Match(oTextIn)
 
@@ -308,8 +308,6 @@ Namespace J2T
                     'check whether correct namespace string
                     If lm.Groups(1).Value <> lName Then
                         Message.MsgBox("Warning, nonmatching Namespace: Source: " & lm.Groups(1).Value & " <> " & lName, MsgBoxStyle.OkOnly, Nothing)
-                    Else
-                        lSearchPat &= " " & lInsert
                     End If
                 Else
                     lSearchPat &= " " & lInsert
@@ -327,6 +325,7 @@ Namespace J2T
             Me.RecordStep(oTraceSW, IWADConversionStep.EnumStepState.OK, String.Concat("Namespaces inserted: ", lSearchPat), lMatch.Index, lcLine, lcPos, lMatch.Length, lPrior, lStep, lMatch.Value)
             Me.oTextOut = lStep
             Me.oState = IWADConversion.EnumState.Executed
+            Return True
 
         End Function 'Execute
 
@@ -358,12 +357,13 @@ Namespace J2T
             Const cRepat As String = "<bi:jspcomment content=""HTMLENCODE($1)"" />"
 
             lStep = DoRegExComment(lStep, _
-                "<%--(.*)(?=--%>)--%>", _
+                "<%--(.*?)(?=--%>)--%>", _
                 cRepat)
 
             oTextOut = lStep
 
             oState = IWADConversion.EnumState.Executed
+            Return True
 
         End Function 'Execute
 
