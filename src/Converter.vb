@@ -346,7 +346,7 @@ Public MustInherit Class Converter
         Dim lSt As ConversionStep
         lSt = Nothing
 
-        If iNo >= 0 AndAlso Array.IndexOf(Me.oOrderSteps, 0) <> -1 AndAlso Me.oTypes.Length > iNo Then
+        If iNo >= 0 AndAlso Array.IndexOf(Me.oOrderSteps, iNo) <> -1 AndAlso Me.oTypes.Length > iNo Then
             If Me.oSteps(iNo) Is Nothing Then
                 Dim loConstructor As System.Reflection.ConstructorInfo
                 loConstructor = Me.oTypes(iNo).GetConstructor(Reflection.BindingFlags.NonPublic Or _

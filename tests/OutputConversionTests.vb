@@ -27,6 +27,28 @@ Public Class OutputConversionTests
         Assert.DoesNotContain("&#160;", lOut)
     End Sub
 
+    ''' <summary>
+    ''' A converter numbering its one step from 1, with the step arrays sized to that number.
+    ''' </summary>
+    Private Class EntityMapFromOne
+        Inherits Converter
+        Public Sub New()
+            MyBase.New("Entity map", "ENTITYMAPFROMONE")
+            oOrderSteps = New Integer() {1}
+            oTypes = New Type() {GetType(T2JSP11.ConversionStepXSLT), GetType(T2JSP11.ConversionStepEntityMap)}
+            oSteps = New IWADConversionStep(1) {}
+            oTraceSW = New TraceSwitch("ENTITYMAPFROMONE", "")
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub AStepOrderWithoutStepZeroRunsItsSteps()
+        Dim lConverter As New EntityMapFromOne()
+        lConverter.TextIN = "<p>a&#160;b</p>"
+        Assert.Equal(IWADConversion.EnumConversionResult.Success, lConverter.Convert())
+        Assert.Equal("<p>a&nbsp;b</p>", lConverter.TextOut)
+    End Sub
+
     <Fact>
     Public Sub T2JSP11RefusesTextThatIsNotXml()
         Dim lOut As String = "before"
