@@ -142,8 +142,11 @@ Partial Public Class WADdlgConversionIn
         Me.StatusBar1.Text = strMsg
         Me.StatusBar1.Refresh()
         ' DoEvents lets the status text repaint while the conversion holds the UI thread, and it
-        ' also lets queued clicks, such as these menu handlers, run before the conversion returns.
+        ' also lets queued clicks run before the conversion returns; the detailed-view menu is off
+        ' meanwhile, as switching views resets the running converter.
+        Me.mnuVerbose.Enabled = False
         System.Windows.Forms.Application.DoEvents()
+        Me.mnuVerbose.Enabled = True
     End Sub
 
 End Class

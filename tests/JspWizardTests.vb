@@ -65,6 +65,40 @@ Public Class JspWizardTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Ctrl+D arrives while the run shows its first step's status: the test's handler, added before
+    ''' the dialog's, queues the key for the dialog's DoEvents.
+    ''' </summary>
+    <Fact>
+    Public Sub CtrlDDuringTheRunLeavesTheRunAlone()
+        Dim lConverter As New J2TConverterIn10()
+        Using lDialog As New WADdlgConversionIn()
+            Dim lPressed As Boolean = False
+            AddHandler lConverter.StatusBar, _
+                Sub(m)
+                    If lPressed Then Return
+                    lPressed = True
+                    lDialog.BeginInvoke(New MethodInvoker( _
+                        Sub()
+                            Dim lKey As System.Windows.Forms.Message = System.Windows.Forms.Message.Create(lDialog.Handle, &H100, New IntPtr(Keys.D), IntPtr.Zero)
+                            GetType(Form).GetMethod("ProcessCmdKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
+                                .Invoke(lDialog, New Object() {lKey, Keys.Control Or Keys.D})
+                        End Sub))
+                End Sub
+            lDialog.ConverterIn10 = lConverter
+            lDialog.TextIn = J2TConversionTests.cPage
+            lDialog.Show()
+            Using lModal As Modal = Modal.Closing(DialogResult.Yes)
+                Find(Of Button)(lDialog, "btnExecute").PerformClick()
+                Assert.Single(lModal.Seen)
+            End Using
+
+            Assert.True(lPressed)
+            Assert.Equal("bi:bisp", lConverter.XDocOut.DocumentElement.Name)
+            Assert.Empty(lDialog.Controls.OfType(Of WADctlConversionInVerbose)())
+        End Using
+    End Sub
+
     <Fact>
     Public Sub TheDetailedViewRunsTheTagPrefixStep()
         Dim lConverter As New J2TConverterIn10()
