@@ -133,6 +133,7 @@ Partial Public Class WADdlgConversionIn
             Me.oConverterIn10.Reset()
             Me.ctlVerbose.Visible = False
             Me.ctlShort.Visible = True
+            Me.mnuVerbose.Checked = False
         End If
     End Sub
 

@@ -65,6 +65,22 @@ Public Class JspWizardTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub TheDetailedViewCanBeShownAgainAfterSwitchingItOff()
+        Using lDialog As New WADdlgConversionIn()
+            lDialog.ConverterIn10 = New J2TConverterIn10()
+            lDialog.TextIn = J2TConversionTests.cPage
+            lDialog.Show()
+            Dim lMenu As MenuItem = lDialog.Menu.MenuItems(0).MenuItems(0)
+            lMenu.PerformClick()
+            lMenu.PerformClick()
+            Assert.False(lMenu.Checked)
+            lMenu.PerformClick()
+            Assert.True(lMenu.Checked)
+            Assert.True(lDialog.Controls.OfType(Of WADctlConversionInVerbose)().Single().Visible)
+        End Using
+    End Sub
+
     ''' <summary>
     ''' Ctrl+D arrives while the run shows its first step's status: the test's handler, added before
     ''' the dialog's, queues the key for the dialog's DoEvents.
