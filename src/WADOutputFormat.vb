@@ -17,7 +17,7 @@ Public Class WADOutputFormat
     ''' belongs to format n. They must stay the same length and in enum order.
     ''' </summary>
     Private Shared smDropDownStrings() As String = New String() {"Bisp (UTF-8) ", "Bisp (Local Encoding) "}
-    Private Shared smFileExtensions() As String = New String() {".bisp;", ".bisp"}
+    Private Shared smFileExtensions() As String = New String() {".bisp", ".bisp"}
     ''' <summary>
     ''' Encoding.UTF8 makes StreamWriter write a byte order mark. Encoding.Default is the system
     ''' ANSI code page.
@@ -61,7 +61,7 @@ Public Class WADOutputFormat
     End Function
 
     ''' <summary>
-    ''' Builds a FileDialog.Filter string of label|pattern pairs, e.g. "Bisp (UTF-8) |*.bisp;|Bisp
+    ''' Builds a FileDialog.Filter string of label|pattern pairs, e.g. "Bisp (UTF-8) |*.bisp|Bisp
     ''' (Local Encoding) |*.bisp".
     ''' </summary>
     Public Shared Overloads Function FilterStrings() As String

@@ -79,6 +79,11 @@ Public Class OutputConversionTests
     End Sub
 
     <Fact>
+    Public Sub TheUtf8FormatsFileNameEndsInBisp()
+        Assert.Equal("t.bisp", "t" & WADOutputFormat.FileExtension(WADOutputFormat.EnumFormats.BISPUTF8))
+    End Sub
+
+    <Fact>
     Public Sub SavingIntoAMissingFolderFailsWithAMessage()
         BExSBMgr.LastMessage = Nothing
         Dim lFile As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"), "t.bisp")
