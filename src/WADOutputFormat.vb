@@ -116,10 +116,11 @@ Public Class WADOutputFormat
         ' False.
         Try
             ' Append is False, so an existing file is overwritten.
-            Dim lstr As System.IO.TextWriter = New System.IO.StreamWriter(iFullFileName, False, smEncoding(CInt(iEnumFormat)))
+            ' Using closes the file also when Write throws, for example on a full disk.
+            Using lstr As System.IO.TextWriter = New System.IO.StreamWriter(iFullFileName, False, smEncoding(CInt(iEnumFormat)))
 
-            lstr.Write(lStrOut)
-            lstr.Close()
+                lstr.Write(lStrOut)
+            End Using
         Catch e As System.IO.DirectoryNotFoundException
             BExSBMgr.SetSBMessage(New BExSBMsgFileIOError(iFullFileName, e))
             Return False
