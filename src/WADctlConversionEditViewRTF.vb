@@ -85,9 +85,9 @@ Public Class WADctlConversionEditViewRTF
         Dim posCR As Integer = 0
         Dim count As Integer = 0
         Dim pos As Integer = 0
-        ' Rows arrive 1-based, and the loop counts the line breaks before the target row. For "ab"
-        ' & vbLf & "cd" with row 2 and col 1: one vbLf at index 2, so the row starts at 3 and the
-        ' result is 4. Row 1 returns col itself; row 0 or less returns the text length.
+        ' Rows and columns arrive 1-based, and the loop counts the line breaks before the target
+        ' row. For "ab" & vbLf & "cd" with row 2 and col 1: one vbLf at index 2, so the row starts
+        ' at 3 and the result is 3. Row 1 returns col - 1; row 0 or less returns the text length.
         row -= 1
         While ((count < row) And (pos <> -1))
             ' Only vbLf counts as a line break; a vbCr before it stays part of the previous row.
@@ -100,7 +100,7 @@ Public Class WADctlConversionEditViewRTF
         If count = row Then
             ' col is added without checking the row length, so a column past the row end points
             ' into the following rows.
-            Return posCR + col
+            Return posCR + col - 1
         Else
             Return str.Length 'row not exist. return end
         End If

@@ -74,9 +74,9 @@ Public Class ManualAssistanceTests
                 JspWizardTests.Find(Of Button)(f, "btnCancel").PerformClick()
             End Sub)
 
-        ' The reader names line 2, position 7 (the end tag c), which lies at index 4 + 7.
+        ' The reader names line 2, position 7 (the end tag c), which lies at index 4 + 6.
         Assert.Contains("Line 2, position 7", lMessage)
-        Assert.Equal(11, lCaret)
+        Assert.Equal(10, lCaret)
     End Sub
 
 End Class
