@@ -42,6 +42,17 @@ Public Class ParseErrorsTests
     End Sub
 
     <Fact>
+    Public Sub DoubleClickingTheEditorChecksItsText()
+        Using lForm As frmConversionParse = ShowForm(cPage)
+            Dim lText As RichTextBox = JspWizardTests.Find(Of RichTextBox)(lForm, "ocxRTFHTML")
+            GetType(Control).GetMethod("OnDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(lText, New Object() {EventArgs.Empty})
+
+            Assert.Equal("Please Fix Errors!", JspWizardTests.Find(Of Label)(lForm, "lblError").Text)
+            Assert.Contains(JspWizardTests.Find(Of ListBox)(lForm, "lstRows").Items.Cast(Of String)(), Function(r) r.StartsWith("error" & vbTab & "3"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub APositionPastTheTextGoesToTheTagAndTemplateChangedClears()
         Using lForm As frmConversionParse = ShowForm(cPage)
             Dim lPane As WADctlConversionParseErrors = JspWizardTests.Find(Of WADctlConversionParseErrors)(lForm, "ctlConvParseErrors")
