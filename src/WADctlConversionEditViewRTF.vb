@@ -443,7 +443,7 @@ Public Class WADctlConversionEditViewRTF
 
             End If
         Else
-            RaiseEvent IsOK(False)
+            RaiseEvent IsOK(True)
             lblError.Text = WADText("855", "No Errors Detected")
             pnlBottomMessages.BackColor = System.Drawing.SystemColors.Window
             lblError.BackColor = SystemColors.Window
@@ -667,6 +667,7 @@ Public Class WADctlConversionEditViewRTF
         Dim Shift As Integer = eventArgs.KeyData \ &H10000
         If GlobalConst.KeyShortCuts.cHelpGlobal.isKey(eventArgs) Then
             KeyCode = 0
+            eventArgs.Handled = True
         End If
 
     End Sub
