@@ -64,10 +64,10 @@ Friend Class ConversionStepInsertRoot
         Dim iPrefixString As String
         Dim iHREF, iPrefix As String
         Dim rgx As Regex
-        rgx = New Regex("<bi:bisp\s([^>]*)>")
+        rgx = New Regex("<bi:bisp(?=[\s/>])([^>]*)>")
         If Not rgx.Match(iStr).Success Then
             iStrLast = iStr
-            ' When no bi:bisp start tag with attributes is found, the whole text is wrapped in one
+            ' When no bi:bisp start tag is found, the whole text is wrapped in one
             ' whose default namespace is HTML 4.0.
             iStr = "<bi:bisp xmlns=""http://www.w3.org/TR/REC-html40"">" & vbCrLf & iStr & vbCrLf & "</bi:bisp>"
             RecordStep(Me.oTraceSW, IWADConversionStep.EnumStepState.OK, " bi:bisp inserted: ", 0, 0, 0, 10, iStrLast, iStr)

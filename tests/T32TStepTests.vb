@@ -1,0 +1,29 @@
+Imports System.Text.RegularExpressions
+Imports com.sap.bi.et.common
+Imports com.sap.bi.et.wad.conv.T32T
+
+''' <summary>
+''' Single steps of the 3.x template conversion, run through a whole batch conversion.
+''' </summary>
+Public Class T32TStepTests
+
+    Public Sub New()
+        BExTrace.TrcBatch.Level = TraceLevel.Error
+    End Sub
+
+    Private Shared Function Converted(ByVal iBody As String) As T32TConverterIn10
+        Dim lConverter As New T32TConverterIn10()
+        lConverter.TextIN = "<html>" & vbCrLf & iBody & vbCrLf & "</html>"
+        Assert.Equal(IWADConversion.EnumConversionResult.Success, lConverter.Convert())
+        Return lConverter
+    End Function
+
+    <Fact>
+    Public Sub RootWithoutAttributesIsNotWrappedAgain()
+        Dim lConverter As New T32TConverterIn10()
+        lConverter.TextIN = "<bi:bisp>" & vbCrLf & "<html><body><p>x</p></body></html>" & vbCrLf & "</bi:bisp>"
+        Assert.Equal(IWADConversion.EnumConversionResult.Success, lConverter.Convert())
+        Assert.Single(Regex.Matches(lConverter.TextOut, "<bi:bisp"))
+    End Sub
+
+End Class
