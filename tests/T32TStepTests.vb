@@ -19,6 +19,12 @@ Public Class T32TStepTests
     End Function
 
     <Fact>
+    Public Sub UnquotedCodeAttributeKeepsTheFollowingAttributes()
+        Dim lConverter As T32TConverterIn10 = Converted("<body><div id=<%=a%> class=""b"">x</div></body>")
+        Assert.Contains("<div class=""b"">", lConverter.TextOut)
+    End Sub
+
+    <Fact>
     Public Sub RootWithoutAttributesIsNotWrappedAgain()
         Dim lConverter As New T32TConverterIn10()
         lConverter.TextIN = "<bi:bisp>" & vbCrLf & "<html><body><p>x</p></body></html>" & vbCrLf & "</bi:bisp>"

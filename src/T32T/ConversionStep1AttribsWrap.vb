@@ -59,7 +59,7 @@ Namespace T32T
             lText = DoRegEx(lText, "(\s*)([A-Z0-9a-z]+)=<SAP_BW_TEXT((.(?!>))*.?)>(\s*(([^>](?!%>))*))>", "$1$5><bi:jspattribute name=""$2""><SAP_BW_TEXT$3/></bi:jspattribute>")
 
             ' Unquoted <% %> values are wrapped the same way and marked style="noquotes".
-            lText = DoRegEx(lText, "(\s*)([A-Z0-9a-z]+)=<%((.(?!%>))*.?)%>(\s*(([^>](?!%>))*))>", "$1$4><bi:jspattribute style=""noquotes"" name=""$2""><%$3%></bi:jspattribute>")
+            lText = DoRegEx(lText, "(\s*)([A-Z0-9a-z]+)=<%((.(?!%>))*.?)%>(\s*(([^>](?!%>))*))>", "$1$5><bi:jspattribute style=""noquotes"" name=""$2""><%$3%></bi:jspattribute>")
 
 
             ' A tag body that already ended in / gets a second one from the replacement, giving
