@@ -25,6 +25,12 @@ Public Class T32TStepTests
     End Sub
 
     <Fact>
+    Public Sub UpperCaseTemplatePropertiesAreFolded()
+        Dim lConverter As T32TConverterIn10 = Converted("<body><bi:TEMPLATEPROPERTIES><bi:param name=""COLOR_2"" value=""#FF0000""/></bi:TEMPLATEPROPERTIES></body>")
+        Assert.Contains("name=""COLOR_LIST""", lConverter.TextOut)
+    End Sub
+
+    <Fact>
     Public Sub RootWithoutAttributesIsNotWrappedAgain()
         Dim lConverter As New T32TConverterIn10()
         lConverter.TextIN = "<bi:bisp>" & vbCrLf & "<html><body><p>x</p></body></html>" & vbCrLf & "</bi:bisp>"

@@ -82,7 +82,7 @@ Namespace T32T
             Dim XNode As XmlNode
             Dim XElement As XmlElement
             If iNode.Name IsNot Nothing Then
-                If iNode.Name = "templateproperties" OrElse iNode.Name = "TEMPLATEPROPERTIES" Then
+                If iNode.LocalName = "templateproperties" OrElse iNode.LocalName = "TEMPLATEPROPERTIES" Then
                     If iNode.Prefix = "bi" AndAlso TypeOf iNode Is XmlElement Then
                         XElement = CType(iNode, XmlElement)
                         ReformatNode(XElement)
