@@ -25,6 +25,12 @@ Public Class T32TStepTests
     End Sub
 
     <Fact>
+    Public Sub MetaTagIsClosed()
+        Dim lDetails As IWADConversionDetails = Converted("<head><meta name=""a"" content=""b""></head><body><p>x</p></body>")
+        Assert.Contains("<meta name=""a"" content=""b""/>", lDetails.ConvStep(T32TConverterIn10.EnumSteps.NAMESPACEBW).TextOut)
+    End Sub
+
+    <Fact>
     Public Sub UpperCaseTemplatePropertiesAreFolded()
         Dim lConverter As T32TConverterIn10 = Converted("<body><bi:TEMPLATEPROPERTIES><bi:param name=""COLOR_2"" value=""#FF0000""/></bi:TEMPLATEPROPERTIES></body>")
         Assert.Contains("name=""COLOR_LIST""", lConverter.TextOut)

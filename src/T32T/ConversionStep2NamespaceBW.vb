@@ -73,10 +73,10 @@ Namespace T32T
                 Dim lContent As String = tMatch.Groups(1).Captures(0).Value
                 Dim lStartPos As Int32 = tMatch.Index
                 Dim lEndPos As Int32 = lStartPos + tMatch.Length
-                Dim lYTagPart As String = t.Substring(tMatch.Index + tMatch.Length - 1, 1)
+                Dim lYTagPart As String = t.Substring(tMatch.Index + tMatch.Length - 2, 1)
                 If lYTagPart <> "/" Then
                     'insert end tag symbol in T, no terminal entry
-                    t.Insert(tMatch.Index + tMatch.Length, "/")
+                    t = t.Insert(tMatch.Index + tMatch.Length - 1, "/")
                 End If
                 ' Searching again from Index + 1 moves past the current tag, so the loop ends
                 ' after the last meta tag.
