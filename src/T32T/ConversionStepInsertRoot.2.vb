@@ -92,9 +92,9 @@ Namespace T32T
             End If
 
             'Insert root element if not already in document
-            Dim sIncludeRoot As String = "<bi:bisp\s([^>]*)>"
-            ' At least one whitespace character must follow the tag name, so only a bi:bisp start
-            ' tag with attributes counts as an existing root.
+            Dim sIncludeRoot As String = "<bi:bisp(?=[\s/>])([^>]*)>"
+            ' A whitespace character, "/" or ">" must follow the tag name, so a bi:bisp start tag
+            ' with or without attributes counts as an existing root.
             Dim oRegexExpression As Regex = New Regex(sIncludeRoot)
             Dim oRegexMatch As Match = oRegexExpression.Match(sTextin)
 
@@ -183,7 +183,6 @@ Namespace T32T
                         Message.MsgBox("Warning, nonmatching Namespace: " _
                                        & "Source: " & oNamespaceMatch.Groups(1).Value & " <> " & sNamespace, MsgBoxStyle.OkOnly, Nothing)
                     Else
-                        sTemplateStartTag = sTemplateStartTag & " " & sWadNamespaceDefinition
                     End If
                 Else   'no hit
                     sTemplateStartTag = sTemplateStartTag & " " & sWadNamespaceDefinition
