@@ -25,10 +25,10 @@ Namespace T32T
 			lReplBWMime = "bwmimerep:///sap/bw/mime/"
 
 			'--- from        /sap/bw/mime  to    REPMIME/sap/bw/mime
-			lTextout = DoRegEx(lTextout, "([""' ])/sap/bw/mime", "$1" & lReplBWMime, RegexOptions.IgnoreCase)
+			lTextout = DoRegEx(lTextout, "([""' ])/sap/bw/mime/?", "$1" & lReplBWMime, RegexOptions.IgnoreCase)
 
 			'--- from        /mime         to    REPMIME/sap/bw/mime
-			lTextout = DoRegEx(lTextout, "([""' ])/mime", "$1" & lReplBWMime, RegexOptions.IgnoreCase)
+			lTextout = DoRegEx(lTextout, "([""' ])/mime/?", "$1" & lReplBWMime, RegexOptions.IgnoreCase)
 
 			'--- from        mime/         to    REPMIME/sap/bw/mime
 			lTextout = DoRegEx(lTextout, "([""' ])mime/", "$1" & lReplBWMime, RegexOptions.IgnoreCase)
