@@ -46,9 +46,9 @@ Friend Class ConversionStepHandmadeCommands
         Dim iAbort As Boolean
         Dim iArgList As ArrayList
         Dim iArgument As String
-        ' Parsing starts only when "cmd=" occurs after the first character. The match is
+        ' Parsing starts only when "cmd=" occurs in the value. The match is
         ' case-sensitive, and any text before it, such as a URL path, is ignored.
-        If at.Value.IndexOf("cmd=") > 0 Then
+        If at.Value.IndexOf("cmd=") >= 0 Then
             iPos = at.Value.IndexOf("cmd=")
             iAbort = False
             iArgList = New ArrayList
