@@ -44,4 +44,11 @@ Public Class T32TStepTests
         Assert.Single(Regex.Matches(lConverter.TextOut, "<bi:bisp"))
     End Sub
 
+    <Fact>
+    Public Sub RootWithAttributesOnTheNextLineIsConverted()
+        Dim lConverter As New T32TConverterIn10()
+        lConverter.TextIN = "<bi:bisp" & vbCrLf & "xmlns=""http://www.w3.org/TR/REC-html40"">" & vbCrLf & "<html><body><p>x</p></body></html>" & vbCrLf & "</bi:bisp>"
+        Assert.Equal(IWADConversion.EnumConversionResult.Success, lConverter.Convert())
+    End Sub
+
 End Class

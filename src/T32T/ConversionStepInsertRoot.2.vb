@@ -116,7 +116,7 @@ Namespace T32T
             End If
 
             'insert namespaces
-            Dim cTemplateStartTag As String = "<bi:bisp(?=[ \t/>])([^>]*)>" 'Only the first start tag of the template (not wadtemplate, bispsnippet ...)
+            Dim cTemplateStartTag As String = "<bi:bisp(?=[\s/>])([^>]*)>" 'Only the first start tag of the template (not wadtemplate, bispsnippet ...)
 
             'Use initial text
             Dim sTextResult As String = sTextin

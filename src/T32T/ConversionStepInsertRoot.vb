@@ -73,9 +73,9 @@ Friend Class ConversionStepInsertRoot
             RecordStep(Me.oTraceSW, IWADConversionStep.EnumStepState.OK, " bi:bisp inserted: ", 0, 0, 0, 10, iStrLast, iStr)
         End If
 
-        ' The lookahead allows a space, tab, "/" or ">" after the name, so "<bi:bisp>" matches
+        ' The lookahead allows whitespace, "/" or ">" after the name, so "<bi:bisp>" matches
         ' while "<bi:bispx" does not. Group 1 is the attribute text.
-        rgx = New Regex("<bi:bisp(?=[ \t/>])([^>]*)>")
+        rgx = New Regex("<bi:bisp(?=[\s/>])([^>]*)>")
         iMatch = rgx.Match(iStr)
         Log.Debug.Assert(iMatch.Success, "No information provided")
 
