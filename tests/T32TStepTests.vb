@@ -51,4 +51,12 @@ Public Class T32TStepTests
         Assert.Equal(IWADConversion.EnumConversionResult.Success, lConverter.Convert())
     End Sub
 
+    <Fact>
+    Public Sub BatchRunShowsNoWarningForAnotherJspNamespace()
+        Using lModal As Modal = Modal.Closing(DialogResult.OK)
+            Converted("<bi:bisp xmlns:jsp=""urn:x"">" & vbCrLf & "<body><p>x</p></body>" & vbCrLf & "</bi:bisp>")
+            Assert.Empty(lModal.Seen)
+        End Using
+    End Sub
+
 End Class

@@ -148,7 +148,9 @@ Namespace T32T
                         If sNamespace <> cBIJSPTLD _
                         AndAlso sNamespace <> cBIJSPTLD2 _
                         AndAlso sNamespace <> cBIJSPTLDURN Then
-                            Message.MsgBox("Template namespace bi: mapped to unknown namespace, please relabel !", MsgBoxStyle.OkOnly, Nothing)
+                            If Not BExTrace.TrcBatch.TraceError Then
+                                Message.MsgBox("Template namespace bi: mapped to unknown namespace, please relabel !", MsgBoxStyle.OkOnly, Nothing)
+                            End If
                         End If
                         ' Any bi mapping, including the known tld names, is declared as the bisp
                         ' namespace. Only unknown values raise a dialog.
@@ -180,8 +182,10 @@ Namespace T32T
                     If oNamespaceMatch.Groups(1).Value <> sNamespace Then
                         ' On a mismatch the source declaration is kept and nothing is appended for
                         ' this prefix.
-                        Message.MsgBox("Warning, nonmatching Namespace: " _
-                                       & "Source: " & oNamespaceMatch.Groups(1).Value & " <> " & sNamespace, MsgBoxStyle.OkOnly, Nothing)
+                        If Not BExTrace.TrcBatch.TraceError Then
+                            Message.MsgBox("Warning, nonmatching Namespace: " _
+                                           & "Source: " & oNamespaceMatch.Groups(1).Value & " <> " & sNamespace, MsgBoxStyle.OkOnly, Nothing)
+                        End If
                     Else
                     End If
                 Else   'no hit

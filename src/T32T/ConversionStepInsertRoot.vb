@@ -90,7 +90,7 @@ Friend Class ConversionStepInsertRoot
                     If iSTWAD = ConversionStepInsertRoot.cBIJSPTLD OrElse iSTWAD = ConversionStepInsertRoot.cBIJSPTLD2 _
                         OrElse iSTWAD = ConversionStepInsertRoot.cBIJSPTLDURN Then
                     Else
-                        MsgBox("Template namespace bi: mapped to unknown namespace, please relabel !")
+                        If Not CONVERSIONLOG.FromF AndAlso Not com.sap.bi.et.common.BExTrace.TrcBatch.TraceError Then MsgBox("Template namespace bi: mapped to unknown namespace, please relabel !")
                     End If
                     iSTWAD = "http://xml.sap.com/2005/01/bi/wad/bisp"
                 End If
@@ -107,11 +107,11 @@ Friend Class ConversionStepInsertRoot
 
             rgx2 = New Regex(Regex.Escape("xmlns:" & iPrefix & "=""") & "([^""]*)""")
             m2 = rgx2.Match(iPrefixString)
-            ' An existing declaration is kept, and a different URI in it only triggers a warning.
-            ' Only missing declarations are appended.
+            ' An existing declaration is kept, and a different URI in it only triggers a warning in
+            ' interactive runs. Only missing declarations are appended.
             If m2.Success Then
                 If m2.Groups(1).Value <> iSTWAD Then
-                    MsgBox("Warning, nonmatching Namespace: Source: " & m2.Groups(1).Value & " <> " & iSTWAD)
+                    If Not CONVERSIONLOG.FromF AndAlso Not com.sap.bi.et.common.BExTrace.TrcBatch.TraceError Then MsgBox("Warning, nonmatching Namespace: Source: " & m2.Groups(1).Value & " <> " & iSTWAD)
                 Else
                 End If
             Else
