@@ -59,4 +59,12 @@ Public Class T32TStepTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub BasetypeStepRunsOnATemplateWithALeadingComment()
+        Dim lConverter As New T32TConverterIn10()
+        Dim lDetails As IWADConversionDetails = lConverter
+        lConverter.TextIN = "<!-- x --><bi:bisp xmlns:bi=""http://xml.sap.com/2005/01/bi/wad/bisp""><bi:item item_id=""A""/></bi:bisp>"
+        Assert.True(lDetails.ExecuteStep(T32TConverterIn10.EnumSteps.DETERMINEBASETYPE))
+    End Sub
+
 End Class

@@ -40,9 +40,8 @@ Namespace T32T
             Dim tItemID As String
             Dim tNode As Xml.XmlElement
 
-            ' Only the document's direct children are visited. For Each casts each one to
-            ' XmlElement, so a non-element child throws InvalidCastException.
-            For Each lXNodeItem In CType(XDocBW, Xml.XmlNode) 'traverse the child nodes of the template
+            ' Every bi:item element of the document is visited.
+            For Each lXNodeItem In all 'traverse the items of the template
                 With lXNodeItem
                     If lXNodeItem.GetAttribute("item_id") <> String.Empty AndAlso _
                        lXNodeItem.GetAttribute("type") = String.Empty Then
