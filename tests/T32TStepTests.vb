@@ -31,6 +31,13 @@ Public Class T32TStepTests
     End Sub
 
     <Fact>
+    Public Sub EveryTextReferenceIsNormalised()
+        Dim lDetails As IWADConversionDetails = Converted("<body><p>" & vbCrLf & "SAP_BW_TEXT?program=A&amp;key=B" & vbCrLf & "SAP_BW_TEXT?program=C&amp;key=D" & vbCrLf & _
+            "<SAP_BW_TEXT program=""A"" key=""B""/></p><p><SAP_BW_TEXT program=""C"" key=""D""/></p></body>")
+        Assert.DoesNotContain("program", lDetails.ConvStep(T32TConverterIn10.EnumSteps.MASKURLTEXT).TextOut)
+    End Sub
+
+    <Fact>
     Public Sub UpperCaseTemplatePropertiesAreFolded()
         Dim lConverter As T32TConverterIn10 = Converted("<body><bi:TEMPLATEPROPERTIES><bi:param name=""COLOR_2"" value=""#FF0000""/></bi:TEMPLATEPROPERTIES></body>")
         Assert.Contains("name=""COLOR_LIST""", lConverter.TextOut)

@@ -96,8 +96,8 @@ Namespace T32T
         End Sub
         ''' <summary>
         ''' Replaces one match per pass so that each replacement gets its own log entry. The loop
-        ''' ends when nothing matches or after 100 passes. If the output still matches the pattern,
-        ''' all 100 passes run and each one is logged.
+        ''' ends when nothing matches or after 100 passes. Each pass searches on after the previous
+        ''' replacement, so a replacement whose output still matches the pattern is not matched again.
         ''' </summary>
         Private Function DoRegEx(ByVal iInput As String, ByVal iInpat As String, ByVal iRepat As String) As String
             Dim i As Integer
@@ -105,14 +105,16 @@ Namespace T32T
             Dim mRegex As New Regex(iInpat)
             Dim mMatch As System.Text.RegularExpressions.Match
             Dim vOutput As String = iInput
+            Dim lStart As Integer = 0
 
             i = 0 'limit for unknown loops
-            While mRegex.Matches(vOutput).Count > 0 And i < 100
+            While mRegex.Matches(vOutput, lStart).Count > 0 And i < 100
                 i += 1
-                mMatch = mRegex.Match(vOutput, 0)
+                mMatch = mRegex.Match(vOutput, lStart)
                 oCount += 1
                 lOrigStep = vOutput
-                vOutput = mRegex.Replace(vOutput, iRepat, 1, 0)
+                vOutput = mRegex.Replace(vOutput, iRepat, 1, lStart)
+                lStart = mMatch.Index + mMatch.Result(iRepat).Length
                 RecordEntry(oCount, lOrigStep, vOutput, mMatch, "bi:jspattribute & " & mMatch.Value)
             End While
             Return vOutput
