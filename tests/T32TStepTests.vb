@@ -44,6 +44,12 @@ Public Class T32TStepTests
     End Sub
 
     <Fact>
+    Public Sub CommandKeepsThePairsAfterAnEmptyValue()
+        Dim lConverter As T32TConverterIn10 = Converted("<body><a href=""page?cmd=refresh&amp;a=&amp;b=c"">x</a></body>")
+        Assert.Contains("<bi:param name=""B"" value=""c""", lConverter.TextOut)
+    End Sub
+
+    <Fact>
     Public Sub RootWithoutAttributesIsNotWrappedAgain()
         Dim lConverter As New T32TConverterIn10()
         lConverter.TextIN = "<bi:bisp>" & vbCrLf & "<html><body><p>x</p></body></html>" & vbCrLf & "</bi:bisp>"

@@ -138,7 +138,6 @@ Friend Class ConversionStepHandmadeCommands
         Dim startsWithSingle As Boolean = False
         Dim startsWithDouble As Boolean = False
         If iString.Substring(iPos).StartsWith("&") Then
-            iPos += "&".Length
             Return ""
         End If
         Dim iPos1 As Integer = iPos
