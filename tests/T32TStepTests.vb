@@ -25,6 +25,15 @@ Public Class T32TStepTests
     End Sub
 
     <Fact>
+    Public Sub SingleQuotedUrlTagIsWrapped()
+        Dim lConverter As New T32TConverterIn10()
+        Dim lDetails As IWADConversionDetails = lConverter
+        lConverter.TextIN = "<a href='<SAP_BW_URL x=1>'>R</a>"
+        lDetails.ExecuteStep(T32TConverterIn10.EnumSteps.ATTRIBSWRAP)
+        Assert.Contains("<a ><bi:jspattribute name=""href""><SAP_BW_URL x=1/>", lDetails.ConvStep(T32TConverterIn10.EnumSteps.ATTRIBSWRAP).TextOut)
+    End Sub
+
+    <Fact>
     Public Sub MetaTagIsClosed()
         Dim lDetails As IWADConversionDetails = Converted("<head><meta name=""a"" content=""b""></head><body><p>x</p></body>")
         Assert.Contains("<meta name=""a"" content=""b""/>", lDetails.ConvStep(T32TConverterIn10.EnumSteps.NAMESPACEBW).TextOut)
