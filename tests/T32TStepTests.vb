@@ -40,6 +40,13 @@ Public Class T32TStepTests
     End Sub
 
     <Fact>
+    Public Sub ExecutedStepsReportSuccess()
+        Dim lDetails As IWADConversionDetails = Converted("<body><p>x</p></body>")
+        Assert.True(lDetails.ConvStep(T32TConverterIn10.EnumSteps.PREFIXMIMES).Execute())
+        Assert.True(lDetails.ConvStep(T32TConverterIn10.EnumSteps.ATTRIBSWRAP).Execute())
+    End Sub
+
+    <Fact>
     Public Sub EveryTextReferenceIsNormalised()
         Dim lDetails As IWADConversionDetails = Converted("<body><p>" & vbCrLf & "SAP_BW_TEXT?program=A&amp;key=B" & vbCrLf & "SAP_BW_TEXT?program=C&amp;key=D" & vbCrLf & _
             "<SAP_BW_TEXT program=""A"" key=""B""/></p><p><SAP_BW_TEXT program=""C"" key=""D""/></p></body>")

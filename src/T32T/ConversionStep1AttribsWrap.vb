@@ -69,6 +69,7 @@ Namespace T32T
 
             oTextOut = lText
             oState = IWADConversion.EnumState.Executed
+            lret = True
 
             Return lret
 

@@ -38,6 +38,7 @@ Namespace T32T
 
 			oTextOut = lTextout
 			oState = IWADConversion.EnumState.Executed
+			ok = True
 			Return ok
 		End Function
 		
