@@ -51,7 +51,7 @@ Namespace T32T
             'Remark: These statements are error-prone for implicite assumptions.
             'Step1: remove any unnecessary blanks between keyword and values
             '2021.6.18: '" ' replaced by '""' in pattern for PROGRAM and KEY
-            tPattern = "(?i)SAP_BW_TEXT\s*program\s*=\s*([^""]\S*)\s+" : tReplace = "SAP_BW_TEXT PROGRAM=""$1"" "
+            tPattern = "(?i)SAP_BW_TEXT\s*program\s*=\s*([^""\s]\S*)\s+" : tReplace = "SAP_BW_TEXT PROGRAM=""$1"" "
             ' Step 2 expects PROGRAM to be quoted already. This pass quotes an unquoted value that
             ' is followed by whitespace.
             t = DoRegEx(t, tPattern, tReplace)
