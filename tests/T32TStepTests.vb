@@ -60,6 +60,12 @@ Public Class T32TStepTests
     End Sub
 
     <Fact>
+    Public Sub UnquotedTextTagKeepsTheFollowingTag()
+        Dim lDetails As IWADConversionDetails = Converted("<body><p><SAP_BW_TEXT program=A key=B/></p></body>")
+        Assert.Contains(":SAP_BW_TEXT]</p></body>", lDetails.ConvStep(T32TConverterIn10.EnumSteps.MASKURLTEXT).TextOut)
+    End Sub
+
+    <Fact>
     Public Sub UpperCaseTemplatePropertiesAreFolded()
         Dim lConverter As T32TConverterIn10 = Converted("<body><bi:TEMPLATEPROPERTIES><bi:param name=""COLOR_2"" value=""#FF0000""/></bi:TEMPLATEPROPERTIES></body>")
         Assert.Contains("name=""COLOR_LIST""", lConverter.TextOut)
