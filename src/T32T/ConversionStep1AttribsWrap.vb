@@ -44,9 +44,10 @@ Namespace T32T
             lRepJSP = "$1$5><bi:jspattribute name=""$2""><SAP_BW_URL$3/></bi:jspattribute>"
             lText = DoRegEx(lText, lPatJSP, lRepJSP)
             'Single quotes 
-            lText = DoRegEx(lText, "(\s*)([A-Z0-9a-z]+)='<SAP_BW_URL((.(?!>))*.?)>'(\s*(([^>](?!%>))*))>", "$1$5><bi:jspattribute name=""$2""><SAP_BW_URL$3/></bi:jspattribute>")
+            ' The URL tag ends in > or in %>; the % of %> stays out of $3.
+            lText = DoRegEx(lText, "(\s*)([A-Z0-9a-z]+)='<SAP_BW_URL((.(?!>))*.??)%?>'(\s*(([^>](?!%>))*))>", "$1$5><bi:jspattribute name=""$2""><SAP_BW_URL$3/></bi:jspattribute>")
             'no quotes
-            lText = DoRegEx(lText, "(\s*)([A-Z0-9a-z]+)=<SAP_BW_URL((.(?!>))*.?)>(\s*(([^>](?!%>))*))>", "$1$5><bi:jspattribute name=""$2""><SAP_BW_URL$3/></bi:jspattribute>")
+            lText = DoRegEx(lText, "(\s*)([A-Z0-9a-z]+)=<SAP_BW_URL((.(?!>))*.??)%?>(\s*(([^>](?!%>))*))>", "$1$5><bi:jspattribute name=""$2""><SAP_BW_URL$3/></bi:jspattribute>")
 
             'General Javascript
 
