@@ -56,7 +56,8 @@ Namespace T32T
             ' is followed by whitespace.
             t = DoRegEx(t, tPattern, tReplace)
             'Step2: ensure " around program and key
-            tPattern = "(?i)SAP_BW_TEXT\s*program\s*=\s*""(\S*)""\s*key=([^""]\S*?)/" : tReplace = "SAP_BW_TEXT PROGRAM=""$1"" KEY=""$2""/"
+            ' The KEY value ends at the first slash before whitespace or '>', not at the line's last slash.
+            tPattern = "(?i)SAP_BW_TEXT\s*program\s*=\s*""(\S*)""\s*key=([^""]\S*?)/(?=[\s>]|$)" : tReplace = "SAP_BW_TEXT PROGRAM=""$1"" KEY=""$2""/"
             t = DoRegEx(t, tPattern, tReplace)
             'Step2a: take care of RingMenu HTML Source with only partial implementation of XML syntax
             tPattern = "(?i)SAP_BW_TEXT\?program=(\S*)&amp;key=(\S*)" : tReplace = "SAP_BW_TEXT?PROGRAM=$1&AMP;KEY=$2"
