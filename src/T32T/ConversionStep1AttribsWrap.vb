@@ -44,9 +44,10 @@ Namespace T32T
             lRepJSP = "$1$5><bi:jspattribute name=""$2""><SAP_BW_URL$3/></bi:jspattribute>"
             lText = DoRegEx(lText, lPatJSP, lRepJSP)
             'Single quotes 
-            lText = DoRegEx(lText, "(\s*)([A-Z0-9a-z]+)='<SAP_BW_URL((.(?!>))*.?)%>'(\s*(([^>](?!%>))*))>", "$1$5><bi:jspattribute name=""$2""><SAP_BW_URL$3/></bi:jspattribute>")
+            ' The URL tag ends in > or in %>; the % of %> stays out of $3.
+            lText = DoRegEx(lText, "(\s*)([A-Z0-9a-z]+)='<SAP_BW_URL((.(?!>))*.??)%?>'(\s*(([^>](?!%>))*))>", "$1$5><bi:jspattribute name=""$2""><SAP_BW_URL$3/></bi:jspattribute>")
             'no quotes
-            lText = DoRegEx(lText, "(\s*)([A-Z0-9a-z]+)=<SAP_BW_URL((.(?!>))*.?)%>(\s*(([^>](?!%>))*))>", "$1$5><bi:jspattribute name=""$2""><SAP_BW_URL$3/></bi:jspattribute>")
+            lText = DoRegEx(lText, "(\s*)([A-Z0-9a-z]+)=<SAP_BW_URL((.(?!>))*.??)%?>(\s*(([^>](?!%>))*))>", "$1$5><bi:jspattribute name=""$2""><SAP_BW_URL$3/></bi:jspattribute>")
 
             'General Javascript
 
@@ -59,7 +60,7 @@ Namespace T32T
             lText = DoRegEx(lText, "(\s*)([A-Z0-9a-z]+)=<SAP_BW_TEXT((.(?!>))*.?)>(\s*(([^>](?!%>))*))>", "$1$5><bi:jspattribute name=""$2""><SAP_BW_TEXT$3/></bi:jspattribute>")
 
             ' Unquoted <% %> values are wrapped the same way and marked style="noquotes".
-            lText = DoRegEx(lText, "(\s*)([A-Z0-9a-z]+)=<%((.(?!%>))*.?)%>(\s*(([^>](?!%>))*))>", "$1$4><bi:jspattribute style=""noquotes"" name=""$2""><%$3%></bi:jspattribute>")
+            lText = DoRegEx(lText, "(\s*)([A-Z0-9a-z]+)=<%((.(?!%>))*.?)%>(\s*(([^>](?!%>))*))>", "$1$5><bi:jspattribute style=""noquotes"" name=""$2""><%$3%></bi:jspattribute>")
 
 
             ' A tag body that already ended in / gets a second one from the replacement, giving
@@ -69,6 +70,7 @@ Namespace T32T
 
             oTextOut = lText
             oState = IWADConversion.EnumState.Executed
+            lret = True
 
             Return lret
 

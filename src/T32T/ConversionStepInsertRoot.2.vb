@@ -92,9 +92,9 @@ Namespace T32T
             End If
 
             'Insert root element if not already in document
-            Dim sIncludeRoot As String = "<bi:bisp\s([^>]*)>"
-            ' At least one whitespace character must follow the tag name, so only a bi:bisp start
-            ' tag with attributes counts as an existing root.
+            Dim sIncludeRoot As String = "<bi:bisp(?=[\s/>])([^>]*)>"
+            ' A whitespace character, "/" or ">" must follow the tag name, so a bi:bisp start tag
+            ' with or without attributes counts as an existing root.
             Dim oRegexExpression As Regex = New Regex(sIncludeRoot)
             Dim oRegexMatch As Match = oRegexExpression.Match(sTextin)
 
@@ -116,7 +116,7 @@ Namespace T32T
             End If
 
             'insert namespaces
-            Dim cTemplateStartTag As String = "<bi:bisp(?=[ \t/>])([^>]*)>" 'Only the first start tag of the template (not wadtemplate, bispsnippet ...)
+            Dim cTemplateStartTag As String = "<bi:bisp(?=[\s/>])([^>]*)>" 'Only the first start tag of the template (not wadtemplate, bispsnippet ...)
 
             'Use initial text
             Dim sTextResult As String = sTextin
@@ -148,7 +148,9 @@ Namespace T32T
                         If sNamespace <> cBIJSPTLD _
                         AndAlso sNamespace <> cBIJSPTLD2 _
                         AndAlso sNamespace <> cBIJSPTLDURN Then
-                            Message.MsgBox("Template namespace bi: mapped to unknown namespace, please relabel !", MsgBoxStyle.OkOnly, Nothing)
+                            If Not BExTrace.TrcBatch.TraceError Then
+                                Message.MsgBox("Template namespace bi: mapped to unknown namespace, please relabel !", MsgBoxStyle.OkOnly, Nothing)
+                            End If
                         End If
                         ' Any bi mapping, including the known tld names, is declared as the bisp
                         ' namespace. Only unknown values raise a dialog.
@@ -180,10 +182,11 @@ Namespace T32T
                     If oNamespaceMatch.Groups(1).Value <> sNamespace Then
                         ' On a mismatch the source declaration is kept and nothing is appended for
                         ' this prefix.
-                        Message.MsgBox("Warning, nonmatching Namespace: " _
-                                       & "Source: " & oNamespaceMatch.Groups(1).Value & " <> " & sNamespace, MsgBoxStyle.OkOnly, Nothing)
+                        If Not BExTrace.TrcBatch.TraceError Then
+                            Message.MsgBox("Warning, nonmatching Namespace: " _
+                                           & "Source: " & oNamespaceMatch.Groups(1).Value & " <> " & sNamespace, MsgBoxStyle.OkOnly, Nothing)
+                        End If
                     Else
-                        sTemplateStartTag = sTemplateStartTag & " " & sWadNamespaceDefinition
                     End If
                 Else   'no hit
                     sTemplateStartTag = sTemplateStartTag & " " & sWadNamespaceDefinition

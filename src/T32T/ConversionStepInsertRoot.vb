@@ -64,18 +64,18 @@ Friend Class ConversionStepInsertRoot
         Dim iPrefixString As String
         Dim iHREF, iPrefix As String
         Dim rgx As Regex
-        rgx = New Regex("<bi:bisp\s([^>]*)>")
+        rgx = New Regex("<bi:bisp(?=[\s/>])([^>]*)>")
         If Not rgx.Match(iStr).Success Then
             iStrLast = iStr
-            ' When no bi:bisp start tag with attributes is found, the whole text is wrapped in one
+            ' When no bi:bisp start tag is found, the whole text is wrapped in one
             ' whose default namespace is HTML 4.0.
             iStr = "<bi:bisp xmlns=""http://www.w3.org/TR/REC-html40"">" & vbCrLf & iStr & vbCrLf & "</bi:bisp>"
             RecordStep(Me.oTraceSW, IWADConversionStep.EnumStepState.OK, " bi:bisp inserted: ", 0, 0, 0, 10, iStrLast, iStr)
         End If
 
-        ' The lookahead allows a space, tab, "/" or ">" after the name, so "<bi:bisp>" matches
+        ' The lookahead allows whitespace, "/" or ">" after the name, so "<bi:bisp>" matches
         ' while "<bi:bispx" does not. Group 1 is the attribute text.
-        rgx = New Regex("<bi:bisp(?=[ \t/>])([^>]*)>")
+        rgx = New Regex("<bi:bisp(?=[\s/>])([^>]*)>")
         iMatch = rgx.Match(iStr)
         Log.Debug.Assert(iMatch.Success, "No information provided")
 
@@ -90,7 +90,7 @@ Friend Class ConversionStepInsertRoot
                     If iSTWAD = ConversionStepInsertRoot.cBIJSPTLD OrElse iSTWAD = ConversionStepInsertRoot.cBIJSPTLD2 _
                         OrElse iSTWAD = ConversionStepInsertRoot.cBIJSPTLDURN Then
                     Else
-                        MsgBox("Template namespace bi: mapped to unknown namespace, please relabel !")
+                        If Not CONVERSIONLOG.FromF AndAlso Not com.sap.bi.et.common.BExTrace.TrcBatch.TraceError Then MsgBox("Template namespace bi: mapped to unknown namespace, please relabel !")
                     End If
                     iSTWAD = "http://xml.sap.com/2005/01/bi/wad/bisp"
                 End If
@@ -107,11 +107,11 @@ Friend Class ConversionStepInsertRoot
 
             rgx2 = New Regex(Regex.Escape("xmlns:" & iPrefix & "=""") & "([^""]*)""")
             m2 = rgx2.Match(iPrefixString)
-            ' An existing declaration is kept, and a different URI in it only triggers a warning.
-            ' Only missing declarations are appended.
+            ' An existing declaration is kept, and a different URI in it only triggers a warning in
+            ' interactive runs. Only missing declarations are appended.
             If m2.Success Then
                 If m2.Groups(1).Value <> iSTWAD Then
-                    MsgBox("Warning, nonmatching Namespace: Source: " & m2.Groups(1).Value & " <> " & iSTWAD)
+                    If Not CONVERSIONLOG.FromF AndAlso Not com.sap.bi.et.common.BExTrace.TrcBatch.TraceError Then MsgBox("Warning, nonmatching Namespace: Source: " & m2.Groups(1).Value & " <> " & iSTWAD)
                 Else
                 End If
             Else
