@@ -2213,7 +2213,7 @@ Namespace T32T
             ' Only a marker written as a double-quoted string literal,
             ' "[SAP_BW_URL:...:SAP_BW_URL]", is turned into a variable. The quote before the start
             ' marker and the quote after the end marker are part of the test. A marker without
-            ' these quotes is stepped over by moving the search position to its end marker.
+            ' these quotes is stepped over by moving the search position past its end marker.
             While lsearchpos >= 0 AndAlso lsearchpos < lContent.Length AndAlso lContent.IndexOf("[SAP_BW_URL:", lsearchpos) >= 0 AndAlso lContent.IndexOf(":SAP_BW_URL]", lsearchpos) > 0
                 lsranfang = lContent.IndexOf("[SAP_BW_URL:", lsearchpos)
                 lsrend = lContent.IndexOf(":SAP_BW_URL]", lsearchpos)
@@ -2267,7 +2267,7 @@ Namespace T32T
 
                     lsearchpos = lsranfang + lJSVarName.Length 'the script element is now shorter than before
                 Else
-                    lsearchpos = lsrend
+                    lsearchpos = lsrend + ":SAP_BW_URL]".Length
                 End If
             End While
 

@@ -1,0 +1,26 @@
+Imports System.Threading.Tasks
+Imports com.sap.bi.et.common
+Imports com.sap.bi.et.wad.conv.T32T
+
+Public Class T32TMigrationTests
+
+    Public Sub New()
+        BExTrace.TrcBatch.Level = TraceLevel.Error
+    End Sub
+
+    <Fact>
+    Public Sub AnUnquotedUrlInAScriptBeforeAnotherUrlDoesNotHang()
+        Dim lConverter As New T32TConverterIn10()
+        lConverter.TextIN = T32TConversionTests.cTemplate.Replace("</head>", _
+            "<script>open('<SAP_BW_URL CMD=""RESET"">'); var b = '<SAP_BW_URL CMD=""PROCESS_HELP_WINDOW"">';</script></head>")
+        Dim lDetails As IWADConversionDetails = lConverter
+        Dim lRun As Task = Task.Run(Sub()
+                                        For i As Integer = 1 To 12
+                                            lDetails.ExecuteStep(i)
+                                        Next
+                                    End Sub)
+        Assert.True(lRun.Wait(20000), "step 12 did not finish")
+        Assert.Equal(IWADConversion.EnumState.Executed, lDetails.ConvStep(T32TConverterIn10.EnumSteps.UNFOLDTEXTBWURL).State)
+    End Sub
+
+End Class
