@@ -23,4 +23,12 @@ Public Class T32TMigrationTests
         Assert.Equal(IWADConversion.EnumState.Executed, lDetails.ConvStep(T32TConverterIn10.EnumSteps.UNFOLDTEXTBWURL).State)
     End Sub
 
+    <Fact>
+    Public Sub AScriptWithADecrementIsKeptAsComment()
+        Dim lConverter As New T32TConverterIn10()
+        lConverter.TextIN = T32TConversionTests.cTemplate.Replace("</head>", "<script>var n = 2; n--;</script></head>")
+        Assert.Equal(IWADConversion.EnumConversionResult.Success, lConverter.Convert())
+        Assert.Contains("n--;", lConverter.TextOut)
+    End Sub
+
 End Class

@@ -359,7 +359,7 @@ Namespace T32T
                         lCommentString = lScriptNODE.InnerXml
                         lCommentString = Me.AdaptCommentsIfNecessary(lCommentString)
                         Dim lNewComment As XmlComment = iRootElement.OwnerDocument.CreateComment(lCommentString)
-                        lCommentString = lNewComment.OuterXml
+                        lCommentString = "<!--" & lNewComment.Value & "-->"
                     End If
 
 
