@@ -31,4 +31,18 @@ Public Class T32TMigrationTests
         Assert.Contains("n--;", lConverter.TextOut)
     End Sub
 
+    <Fact>
+    Public Sub AnAnchorItemWithACommentHandsItsParamsToTheCommand()
+        Dim lConverter As New T32TConverterIn10()
+        lConverter.TextIN = _
+            "<bi:bisp xmlns:bi=""http://xml.sap.com/2005/01/bi/wad/bisp"" xmlns=""http://www.w3.org/TR/REC-html40""><html><body>" & _
+            "<bi:command type=""SET_ITEM_PARAMETERS""><bi:param name=""INIT_PARAMETERS""/><bi:param name=""ANCHORID"" value=""1000""/></bi:command>" & _
+            "<bi:item type=""CL_RSR_WWW_ITEM_TABLE"" name=""__ANCHORID__1000""><!-- copy --><bi:param name=""WIDTH"" value=""300""/></bi:item>" & _
+            "</body></html></bi:bisp>"
+        Dim lDetails As IWADConversionDetails = lConverter
+        lDetails.ExecuteStep(T32TConverterIn10.EnumSteps.MIGTRANSFORM2)
+        Assert.Equal(IWADConversion.EnumState.Executed, lDetails.ConvStep(T32TConverterIn10.EnumSteps.MIGTRANSFORM2).State)
+        Assert.Contains("<bi:param name=""WIDTH"" value=""300"" />", lConverter.TextOut)
+    End Sub
+
 End Class

@@ -572,7 +572,7 @@ Namespace T32T
                         ' Snapshot of the children, because moving a param under INIT_PARAMETERS
                         ' removes it from the item's live ChildNodes.
                         Dim lAlClonedCommandChilds As New ArrayList
-                        Dim lCmdChildInner As XmlElement
+                        Dim lCmdChildInner As XmlNode
                         For Each lCmdChildInner In lCmdChildList
                             lAlClonedCommandChilds.Add(lCmdChildInner)
                         Next
