@@ -594,7 +594,7 @@ Namespace T32T
 								End If
 							Next
 							If Not llsb0 = 0 Then
-								Dim a1(llen - llsb0 - 1) As Byte
+								Dim a1(lblob.Length - llsb0 - 1) As Byte
 								Dim i5 As Integer = 0
 								While llsb0 < lblob.Length
 									a1(i5) = lblob(llsb0)
@@ -654,7 +654,7 @@ Namespace T32T
 										bValid = False
 									Else
 
-										Dim lsSubstr As String = lscustomizing.Substring(0, lendIndex + "</SAPChartCustomizing>".Length + 1)
+										Dim lsSubstr As String = lscustomizing.Substring(0, lendIndex + "</SAPChartCustomizing>".Length)
 										Try
 											ldocument.LoadXml(lsSubstr)
 										Catch ex4 As Exception
