@@ -68,6 +68,7 @@ Friend Class ConversionStepMIGJAVA
         End Try
         Me.oTextOut = Xdoc.ToIndentString
         Me.oState = IWADConversion.EnumState.Executed
+        Return True
     End Function
 End Class
 End Namespace

@@ -409,7 +409,7 @@ Namespace T32T
                 lRetString = "/*" & lRetString.Substring(7)
             End If
             If lRetString.EndsWith("--&gt;") Then
-                Dim lIndexOf As Integer = lRetString.IndexOf("--&gt;")
+                Dim lIndexOf As Integer = lRetString.LastIndexOf("--&gt;")
                 Dim lRetString2 As String = lRetString.Substring(0, lIndexOf)
                 lRetString = lRetString2 & "*/"
             End If
