@@ -23,6 +23,25 @@ Public Class T32TMigrationTests
         Assert.Equal(IWADConversion.EnumState.Executed, lDetails.ConvStep(T32TConverterIn10.EnumSteps.UNFOLDTEXTBWURL).State)
     End Sub
 
+    ''' <summary>Runs the steps up to Unfold Text BWURL (12) on a 3.x template and returns its text.</summary>
+    Private Shared Function UnfoldTextBwUrl(ByVal iTemplate As String) As String
+        Dim lConverter As New T32TConverterIn10()
+        lConverter.TextIN = iTemplate
+        Dim lDetails As IWADConversionDetails = lConverter
+        For i As Integer = 1 To 12
+            lDetails.ExecuteStep(i)
+        Next
+        Assert.Equal(IWADConversion.EnumState.Executed, lDetails.ConvStep(T32TConverterIn10.EnumSteps.UNFOLDTEXTBWURL).State)
+        Return lConverter.TextOut
+    End Function
+
+    <Fact>
+    Public Sub AResetItemSequenceWithALowercaseItemIsAnchored()
+        Dim lOut As String = UnfoldTextBwUrl(T32TConversionTests.cTemplate.Replace("<p>", _
+            "<p><a href=""<SAP_BW_URL CMD_1='cmd=reset_item&item=CHART_1'>"">r</a>"))
+        Assert.Contains("<bi:item name=""__ANCHORID__1000"" type=""CL_RSR_WWW_ITEM_CHART""", lOut)
+    End Sub
+
     <Fact>
     Public Sub AScriptWithADecrementIsKeptAsComment()
         Dim lConverter As New T32TConverterIn10()

@@ -908,7 +908,9 @@ Namespace T32T
 
             '' 1) Give an anchor ID to each bi:item command in the tree.
             '' Found using the ItemName
-            lNode = iCommandXmlElement.SelectSingleNode("./bi:param[@name=""ITEM""]", Wadconst.BINamespaceManager.xmlnsmgr)
+            ' The name is matched in any case, as EnrichEmptyCommandInternal does: a split sequence
+            ' keeps names as written, e.g. item.
+            lNode = iCommandXmlElement.SelectSingleNode("./bi:param[translate(@name,""item"",""ITEM"")=""ITEM""]", Wadconst.BINamespaceManager.xmlnsmgr)
             Dim lItemName As String
             If TypeOf lNode Is Xml.XmlElement Then
                 Dim lNodeElement As Xml.XmlElement
