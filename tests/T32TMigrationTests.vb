@@ -43,6 +43,14 @@ Public Class T32TMigrationTests
     End Sub
 
     <Fact>
+    Public Sub ATextInAScriptBecomesAVariableAndTheScriptStays()
+        Dim lOut As String = UnfoldTextBwUrl(T32TConversionTests.cTemplate.Replace("</head>", _
+            "<script>var b = ""<SAP_BW_TEXT PROGRAM=""P"" KEY=""K"">"";</script></head>"))
+        Assert.Matches("<bi:javascriptvariable name=""BISPJSVAR_BWTEXT_1_[^""]+"">\s*<bi:text program=""P"" key=""K"" />", lOut)
+        Assert.Contains("var b = ", lOut)
+    End Sub
+
+    <Fact>
     Public Sub AScriptWithADecrementIsKeptAsComment()
         Dim lConverter As New T32TConverterIn10()
         lConverter.TextIN = T32TConversionTests.cTemplate.Replace("</head>", "<script>var n = 2; n--;</script></head>")

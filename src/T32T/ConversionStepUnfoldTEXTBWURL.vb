@@ -2337,11 +2337,11 @@ Namespace T32T
             lOldcontent = lContent
 
             lsearchpos = 0
-            While lsearchpos > 0 AndAlso lsearchpos < lContent.Length AndAlso lContent.IndexOf("[SAP_BW_TEXT:", lsearchpos) >= 0 AndAlso lContent.IndexOf(":SAP_BW_TEXT]", lsearchpos) > 0
+            While lsearchpos >= 0 AndAlso lsearchpos < lContent.Length AndAlso lContent.IndexOf("[SAP_BW_TEXT:", lsearchpos) >= 0 AndAlso lContent.IndexOf(":SAP_BW_TEXT]", lsearchpos) > 0
                 lsranfang = lContent.IndexOf("[SAP_BW_TEXT:", lsearchpos)
                 lsrend = lContent.IndexOf(":SAP_BW_TEXT]", lsearchpos)
                 'possible for this method has been already a replacement into the same script
-                If lContent.Substring(lsearchpos - 1).StartsWith("""[SAP_BW_TEXT:") AndAlso lContent.Substring(lsrend).StartsWith(":SAP_BW_TEXT]""") Then
+                If lContent.Substring(lsranfang - 1).StartsWith("""[SAP_BW_TEXT:") AndAlso lContent.Substring(lsrend).StartsWith(":SAP_BW_TEXT]""") Then
                     Dim lhead As Boolean = False
 
                     Dim lJSVarName As String
@@ -2351,7 +2351,7 @@ Namespace T32T
                     Dim lURLorigincnt As Integer
 
                     lURLstartinat = "[SAP_BW_TEXT:"
-                    lURLoriginstart = lsearchpos + lURLstartinat.Length
+                    lURLoriginstart = lsranfang + lURLstartinat.Length
                     lURLorigincnt = lsrend - lURLoriginstart
 
                     lurlin = Xml.XmlConvert.DecodeName(lContent.Substring(lURLoriginstart, lURLorigincnt))
