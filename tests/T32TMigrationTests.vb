@@ -51,6 +51,22 @@ Public Class T32TMigrationTests
     End Sub
 
     <Fact>
+    Public Sub AnUnquotedTextInAScriptBeforeAnotherTextDoesNotHang()
+        Dim lTemplate As String = T32TConversionTests.cTemplate.Replace("</head>", _
+            "<script>var a = '<SAP_BW_TEXT PROGRAM=""P"" KEY=""A"">'; var b = ""<SAP_BW_TEXT PROGRAM=""P"" KEY=""B"">"";</script></head>")
+        Dim lRun As Task(Of String) = Task.Run(Function() UnfoldTextBwUrl(lTemplate))
+        Assert.True(lRun.Wait(20000), "step 12 did not finish")
+        Assert.Matches("<bi:javascriptvariable name=""[^""]+"">\s*<bi:text program=""P"" key=""B"" />", lRun.Result)
+    End Sub
+
+    <Fact>
+    Public Sub ATextInAScriptWithALowercaseKeyIsSteppedOver()
+        Dim lOut As String = UnfoldTextBwUrl(T32TConversionTests.cTemplate.Replace("</head>", _
+            "<script>var a = ""<SAP_BW_TEXT program=""P"" key=""A"">""; var b = ""<SAP_BW_TEXT PROGRAM=""P"" KEY=""B"">"";</script></head>"))
+        Assert.Matches("<bi:javascriptvariable name=""[^""]+"">\s*<bi:text program=""P"" key=""B"" />", lOut)
+    End Sub
+
+    <Fact>
     Public Sub AScriptWithADecrementIsKeptAsComment()
         Dim lConverter As New T32TConverterIn10()
         lConverter.TextIN = T32TConversionTests.cTemplate.Replace("</head>", "<script>var n = 2; n--;</script></head>")

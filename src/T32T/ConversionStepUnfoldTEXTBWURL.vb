@@ -2387,12 +2387,12 @@ Namespace T32T
 
                             lsearchpos = lsranfang + lJSVarName.Length 'the script element is now shorter than before
                         Else
-                            lsearchpos += 2
+                            lsearchpos = lsrend + ":SAP_BW_TEXT]".Length
                         End If
                     End If
 
                 Else
-                    lsearchpos = lsrend
+                    lsearchpos = lsrend + ":SAP_BW_TEXT]".Length
                 End If
             End While
 
