@@ -2370,7 +2370,7 @@ Namespace T32T
                         collectText(lScriptElement, lJSVarName, iInjectList, lProgram, lKey)
 
                         lContent = lContent.Remove(lsranfang - 1, lsrend + "[SAP_BW_TEXT:".Length + 1 - lsranfang + 1) 'remove the url section
-                        lContent.Insert(lsranfang - 1, lJSVarName) 'inject the JSVarNAME
+                        lContent = lContent.Insert(lsranfang - 1, lJSVarName) 'inject the JSVarNAME
 
                         lsearchpos = lsranfang + lJSVarName.Length 'the script element is now shorter than before
                     Else
@@ -2383,7 +2383,7 @@ Namespace T32T
                             collectText(lScriptElement, lJSVarName, iInjectList, lProgram, lKey)
 
                             lContent = lContent.Remove(lsranfang - 1, lsrend + "[SAP_BW_TEXT:".Length + 1 - lsranfang + 1) 'remove the url section
-                            lContent.Insert(lsranfang - 1, lJSVarName) 'inject the JSVarNAME
+                            lContent = lContent.Insert(lsranfang - 1, lJSVarName) 'inject the JSVarNAME
 
                             lsearchpos = lsranfang + lJSVarName.Length 'the script element is now shorter than before
                         Else
