@@ -43,6 +43,14 @@ Public Class T32TMigrationTests
     End Sub
 
     <Fact>
+    Public Sub AResetWithAFilterIsCondensedAfterAResetWithout()
+        Dim lOut As String = UnfoldTextBwUrl(T32TConversionTests.cTemplate.Replace("<p>", _
+            "<p><a href=""<SAP_BW_URL CMD='RESET_DATA_PROVIDER' DATA_PROVIDER='DP_1'>"">r</a>" & _
+            "<a href=""<SAP_BW_URL CMD='RESET_DATA_PROVIDER' DATA_PROVIDER='DP_1' FILTER_IOBJNM='0X' FILTER_VALUE='A'>"">f</a>"))
+        Assert.Equal(1, Text.RegularExpressions.Regex.Matches(lOut, "RESET_DATA_PROVIDER").Count)
+    End Sub
+
+    <Fact>
     Public Sub ATextInAScriptBecomesAVariableAndTheScriptStays()
         Dim lOut As String = UnfoldTextBwUrl(T32TConversionTests.cTemplate.Replace("</head>", _
             "<script>var b = ""<SAP_BW_TEXT PROGRAM=""P"" KEY=""K"">"";</script></head>"))

@@ -189,7 +189,7 @@ Namespace T32T
                 End If
 
                 If lSibNode Is Nothing Then
-                    Exit Sub
+                    Continue For
                 End If
 
                 '' Currently the only params of a reset_dataprovider command is data_provider and multi (which is starred)
