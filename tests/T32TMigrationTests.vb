@@ -51,6 +51,13 @@ Public Class T32TMigrationTests
     End Sub
 
     <Fact>
+    Public Sub AnElementAfterAConvertedTextIsSearchedToo()
+        Dim lOut As String = UnfoldTextBwUrl(T32TConversionTests.cTemplate.Replace("<p>", _
+            "<p><SAP_BW_TEXT PROGRAM=""P"" KEY=""A""><b><SAP_BW_TEXT PROGRAM=""P"" KEY=""B""></b>"))
+        Assert.Contains("<bi:text program=""P"" key=""B"" />", lOut)
+    End Sub
+
+    <Fact>
     Public Sub ATextInAScriptBecomesAVariableAndTheScriptStays()
         Dim lOut As String = UnfoldTextBwUrl(T32TConversionTests.cTemplate.Replace("</head>", _
             "<script>var b = ""<SAP_BW_TEXT PROGRAM=""P"" KEY=""K"">"";</script></head>"))

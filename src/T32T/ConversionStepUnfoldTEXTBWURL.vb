@@ -1669,9 +1669,13 @@ Namespace T32T
             End If
 
             If iel.HasChildNodes Then
-                Dim lChildList As XmlNodeList
+                Dim lChildList As New ArrayList
                 Dim lChild As XmlNode
-                lChildList = iel.ChildNodes
+                ' A text node with a marker is removed on its visit, which would end the walk of
+                ' the live ChildNodes list. Walking a snapshot reaches the siblings after it too.
+                For Each lChild In iel.ChildNodes
+                    lChildList.Add(lChild)
+                Next
                 For Each lChild In lChildList
                     If TypeOf lChild Is XmlElement Then
                         ' Children are visited without their siblings, since the loop here already
