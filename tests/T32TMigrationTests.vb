@@ -51,6 +51,13 @@ Public Class T32TMigrationTests
     End Sub
 
     <Fact>
+    Public Sub ADataProviderCopiedToTheFilterKeepsItsText()
+        Dim lOut As String = UnfoldTextBwUrl(T32TConversionTests.cTemplate.Replace("<p>", _
+            "<p><a href=""<SAP_BW_URL CMD='RESET_DATA_PROVIDER' DATA_PROVIDER='SAP_BW_TEXT?PROGRAM=P&KEY=K' FILTER_IOBJNM='0X'>"">f</a>"))
+        Assert.Matches("<bi:command type=""SET_FILTER"">\s*<bi:param name=""FILTER_IOBJNM"" value=""0X"" />\s*<bi:param name=""DATA_PROVIDER"" value="""">\s*<bi:text program=""P"" key=""K"" />", lOut)
+    End Sub
+
+    <Fact>
     Public Sub AnElementAfterAConvertedTextIsSearchedToo()
         Dim lOut As String = UnfoldTextBwUrl(T32TConversionTests.cTemplate.Replace("<p>", _
             "<p><SAP_BW_TEXT PROGRAM=""P"" KEY=""A""><b><SAP_BW_TEXT PROGRAM=""P"" KEY=""B""></b>"))

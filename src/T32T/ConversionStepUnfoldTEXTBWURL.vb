@@ -559,6 +559,7 @@ Namespace T32T
                 If TypeOf lChild Is Xml.XmlElement Then
                     lChildXmlElement = CType(lChild, Xml.XmlElement)
                     lCopedChildXmlElement = CloneXmlElementDeep(lChildXmlElement)
+                    lNewXmlElement.AppendChild(lCopedChildXmlElement)
                 End If
             Next
 
