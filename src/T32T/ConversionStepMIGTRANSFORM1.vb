@@ -618,7 +618,7 @@ Namespace T32T
 
 							Dim lsblobid As String = lChartItem.GetAttribute("name")
 
-							Dim li2 As Integer = 0
+							Dim li2 As Integer = -1
 							Dim ltbi2 As RSZW_BLOBINFO
 
 							'find blobinfo
@@ -628,6 +628,8 @@ Namespace T32T
 									Exit For
 								End If
 							Next
+							' A chart item without a blob info entry of its own gets no customizing.
+							If li2 = -1 Then Continue For
 
 							Dim ldocument As New XmlDocument
 							Dim bValid As Boolean = True
@@ -688,6 +690,7 @@ Namespace T32T
 							'The ITEM_NAME determined before gets searched with the hash function to obtain the combination of ITEM_NAME and its corresponding x_chartcustomizing
 							ls_item_name = lChartItem.GetAttribute("name")
 							x_chartcustomizing = lxml_blobinfos2.Item(ls_item_name)
+							If x_chartcustomizing Is Nothing Then Continue For
 
 							' use the found XML chart customizing and add it to the item itself
 							' (which is the desired result of the enhancement process and fulfills
