@@ -22,8 +22,8 @@ Namespace T32T
 #Region "Members, CTOR, etc"
 
 		''' <summary>
-		''' Shared lazy cache of the spliced stylesheets. It is filled once per process and never
-		''' re-fetched, whatever the first fetch returned. Ten slots exist, but only 0 to 8 are
+		''' Shared lazy cache of the spliced stylesheets. It is filled once per process and not
+		''' re-fetched, unless the backend fetch threw. Ten slots exist, but only 0 to 8 are
 		''' filled.
 		''' </summary>
 		Private Shared sXSLTStore() As String
@@ -78,8 +78,12 @@ Namespace T32T
 						Catch exRFC As Exception
 							lno = WADRFCMessageDisplay.ProcessRFCException(exRFC, lno, "RZX2_MIG3X70_DATA_GET")
 							Log.Debug.Exception("XSLT-Conversion: ", exRFC)
+							' A failed fetch is not cached: the steps get no stylesheet and fail, and the next
+							' call fetches again.
+							sXSLTStore = Nothing
 						End Try
 						com.sap.bi.et.common.appl.State.Free()
+						If sXSLTStore Is Nothing Then Return New String(9) {}
 						If lno <> 0 Then
 							'this condition can be ignored, because it is checked in processRFCResult
 						End If
