@@ -22,8 +22,8 @@ Namespace T32T
 #Region "Members, CTOR, etc"
 
 		''' <summary>
-		''' Shared lazy cache of the spliced stylesheets. It is filled once per process and never
-		''' re-fetched, whatever the first fetch returned. Ten slots exist, but only 0 to 8 are
+		''' Shared lazy cache of the spliced stylesheets. It is filled once per process and not
+		''' re-fetched, unless the backend fetch threw. Ten slots exist, but only 0 to 8 are
 		''' filled.
 		''' </summary>
 		Private Shared sXSLTStore() As String
@@ -78,8 +78,12 @@ Namespace T32T
 						Catch exRFC As Exception
 							lno = WADRFCMessageDisplay.ProcessRFCException(exRFC, lno, "RZX2_MIG3X70_DATA_GET")
 							Log.Debug.Exception("XSLT-Conversion: ", exRFC)
+							' A failed fetch is not cached: the steps get no stylesheet and fail, and the next
+							' call fetches again.
+							sXSLTStore = Nothing
 						End Try
 						com.sap.bi.et.common.appl.State.Free()
+						If sXSLTStore Is Nothing Then Return New String(9) {}
 						If lno <> 0 Then
 							'this condition can be ignored, because it is checked in processRFCResult
 						End If
@@ -594,7 +598,7 @@ Namespace T32T
 								End If
 							Next
 							If Not llsb0 = 0 Then
-								Dim a1(llen - llsb0 - 1) As Byte
+								Dim a1(lblob.Length - llsb0 - 1) As Byte
 								Dim i5 As Integer = 0
 								While llsb0 < lblob.Length
 									a1(i5) = lblob(llsb0)
@@ -618,7 +622,7 @@ Namespace T32T
 
 							Dim lsblobid As String = lChartItem.GetAttribute("name")
 
-							Dim li2 As Integer = 0
+							Dim li2 As Integer = -1
 							Dim ltbi2 As RSZW_BLOBINFO
 
 							'find blobinfo
@@ -628,6 +632,8 @@ Namespace T32T
 									Exit For
 								End If
 							Next
+							' A chart item without a blob info entry of its own gets no customizing.
+							If li2 = -1 Then Continue For
 
 							Dim ldocument As New XmlDocument
 							Dim bValid As Boolean = True
@@ -654,7 +660,7 @@ Namespace T32T
 										bValid = False
 									Else
 
-										Dim lsSubstr As String = lscustomizing.Substring(0, lendIndex + "</SAPChartCustomizing>".Length + 1)
+										Dim lsSubstr As String = lscustomizing.Substring(0, lendIndex + "</SAPChartCustomizing>".Length)
 										Try
 											ldocument.LoadXml(lsSubstr)
 										Catch ex4 As Exception
@@ -688,6 +694,7 @@ Namespace T32T
 							'The ITEM_NAME determined before gets searched with the hash function to obtain the combination of ITEM_NAME and its corresponding x_chartcustomizing
 							ls_item_name = lChartItem.GetAttribute("name")
 							x_chartcustomizing = lxml_blobinfos2.Item(ls_item_name)
+							If x_chartcustomizing Is Nothing Then Continue For
 
 							' use the found XML chart customizing and add it to the item itself
 							' (which is the desired result of the enhancement process and fulfills

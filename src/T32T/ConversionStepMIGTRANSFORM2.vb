@@ -359,7 +359,7 @@ Namespace T32T
                         lCommentString = lScriptNODE.InnerXml
                         lCommentString = Me.AdaptCommentsIfNecessary(lCommentString)
                         Dim lNewComment As XmlComment = iRootElement.OwnerDocument.CreateComment(lCommentString)
-                        lCommentString = lNewComment.OuterXml
+                        lCommentString = "<!--" & lNewComment.Value & "-->"
                     End If
 
 
@@ -409,7 +409,7 @@ Namespace T32T
                 lRetString = "/*" & lRetString.Substring(7)
             End If
             If lRetString.EndsWith("--&gt;") Then
-                Dim lIndexOf As Integer = lRetString.IndexOf("--&gt;")
+                Dim lIndexOf As Integer = lRetString.LastIndexOf("--&gt;")
                 Dim lRetString2 As String = lRetString.Substring(0, lIndexOf)
                 lRetString = lRetString2 & "*/"
             End If
@@ -572,7 +572,7 @@ Namespace T32T
                         ' Snapshot of the children, because moving a param under INIT_PARAMETERS
                         ' removes it from the item's live ChildNodes.
                         Dim lAlClonedCommandChilds As New ArrayList
-                        Dim lCmdChildInner As XmlElement
+                        Dim lCmdChildInner As XmlNode
                         For Each lCmdChildInner In lCmdChildList
                             lAlClonedCommandChilds.Add(lCmdChildInner)
                         Next

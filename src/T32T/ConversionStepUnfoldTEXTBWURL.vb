@@ -189,7 +189,7 @@ Namespace T32T
                 End If
 
                 If lSibNode Is Nothing Then
-                    Exit Sub
+                    Continue For
                 End If
 
                 '' Currently the only params of a reset_dataprovider command is data_provider and multi (which is starred)
@@ -559,6 +559,7 @@ Namespace T32T
                 If TypeOf lChild Is Xml.XmlElement Then
                     lChildXmlElement = CType(lChild, Xml.XmlElement)
                     lCopedChildXmlElement = CloneXmlElementDeep(lChildXmlElement)
+                    lNewXmlElement.AppendChild(lCopedChildXmlElement)
                 End If
             Next
 
@@ -908,7 +909,9 @@ Namespace T32T
 
             '' 1) Give an anchor ID to each bi:item command in the tree.
             '' Found using the ItemName
-            lNode = iCommandXmlElement.SelectSingleNode("./bi:param[@name=""ITEM""]", Wadconst.BINamespaceManager.xmlnsmgr)
+            ' The name is matched in any case, as EnrichEmptyCommandInternal does: a split sequence
+            ' keeps names as written, e.g. item.
+            lNode = iCommandXmlElement.SelectSingleNode("./bi:param[translate(@name,""item"",""ITEM"")=""ITEM""]", Wadconst.BINamespaceManager.xmlnsmgr)
             Dim lItemName As String
             If TypeOf lNode Is Xml.XmlElement Then
                 Dim lNodeElement As Xml.XmlElement
@@ -1667,9 +1670,13 @@ Namespace T32T
             End If
 
             If iel.HasChildNodes Then
-                Dim lChildList As XmlNodeList
+                Dim lChildList As New ArrayList
                 Dim lChild As XmlNode
-                lChildList = iel.ChildNodes
+                ' A text node with a marker is removed on its visit, which would end the walk of
+                ' the live ChildNodes list. Walking a snapshot reaches the siblings after it too.
+                For Each lChild In iel.ChildNodes
+                    lChildList.Add(lChild)
+                Next
                 For Each lChild In lChildList
                     If TypeOf lChild Is XmlElement Then
                         ' Children are visited without their siblings, since the loop here already
@@ -2213,7 +2220,7 @@ Namespace T32T
             ' Only a marker written as a double-quoted string literal,
             ' "[SAP_BW_URL:...:SAP_BW_URL]", is turned into a variable. The quote before the start
             ' marker and the quote after the end marker are part of the test. A marker without
-            ' these quotes is stepped over by moving the search position to its end marker.
+            ' these quotes is stepped over by moving the search position past its end marker.
             While lsearchpos >= 0 AndAlso lsearchpos < lContent.Length AndAlso lContent.IndexOf("[SAP_BW_URL:", lsearchpos) >= 0 AndAlso lContent.IndexOf(":SAP_BW_URL]", lsearchpos) > 0
                 lsranfang = lContent.IndexOf("[SAP_BW_URL:", lsearchpos)
                 lsrend = lContent.IndexOf(":SAP_BW_URL]", lsearchpos)
@@ -2267,7 +2274,7 @@ Namespace T32T
 
                     lsearchpos = lsranfang + lJSVarName.Length 'the script element is now shorter than before
                 Else
-                    lsearchpos = lsrend
+                    lsearchpos = lsrend + ":SAP_BW_URL]".Length
                 End If
             End While
 
@@ -2335,11 +2342,11 @@ Namespace T32T
             lOldcontent = lContent
 
             lsearchpos = 0
-            While lsearchpos > 0 AndAlso lsearchpos < lContent.Length AndAlso lContent.IndexOf("[SAP_BW_TEXT:", lsearchpos) >= 0 AndAlso lContent.IndexOf(":SAP_BW_TEXT]", lsearchpos) > 0
+            While lsearchpos >= 0 AndAlso lsearchpos < lContent.Length AndAlso lContent.IndexOf("[SAP_BW_TEXT:", lsearchpos) >= 0 AndAlso lContent.IndexOf(":SAP_BW_TEXT]", lsearchpos) > 0
                 lsranfang = lContent.IndexOf("[SAP_BW_TEXT:", lsearchpos)
                 lsrend = lContent.IndexOf(":SAP_BW_TEXT]", lsearchpos)
                 'possible for this method has been already a replacement into the same script
-                If lContent.Substring(lsearchpos - 1).StartsWith("""[SAP_BW_TEXT:") AndAlso lContent.Substring(lsrend).StartsWith(":SAP_BW_TEXT]""") Then
+                If lContent.Substring(lsranfang - 1).StartsWith("""[SAP_BW_TEXT:") AndAlso lContent.Substring(lsrend).StartsWith(":SAP_BW_TEXT]""") Then
                     Dim lhead As Boolean = False
 
                     Dim lJSVarName As String
@@ -2349,7 +2356,7 @@ Namespace T32T
                     Dim lURLorigincnt As Integer
 
                     lURLstartinat = "[SAP_BW_TEXT:"
-                    lURLoriginstart = lsearchpos + lURLstartinat.Length
+                    lURLoriginstart = lsranfang + lURLstartinat.Length
                     lURLorigincnt = lsrend - lURLoriginstart
 
                     lurlin = Xml.XmlConvert.DecodeName(lContent.Substring(lURLoriginstart, lURLorigincnt))
@@ -2368,7 +2375,7 @@ Namespace T32T
                         collectText(lScriptElement, lJSVarName, iInjectList, lProgram, lKey)
 
                         lContent = lContent.Remove(lsranfang - 1, lsrend + "[SAP_BW_TEXT:".Length + 1 - lsranfang + 1) 'remove the url section
-                        lContent.Insert(lsranfang - 1, lJSVarName) 'inject the JSVarNAME
+                        lContent = lContent.Insert(lsranfang - 1, lJSVarName) 'inject the JSVarNAME
 
                         lsearchpos = lsranfang + lJSVarName.Length 'the script element is now shorter than before
                     Else
@@ -2381,16 +2388,16 @@ Namespace T32T
                             collectText(lScriptElement, lJSVarName, iInjectList, lProgram, lKey)
 
                             lContent = lContent.Remove(lsranfang - 1, lsrend + "[SAP_BW_TEXT:".Length + 1 - lsranfang + 1) 'remove the url section
-                            lContent.Insert(lsranfang - 1, lJSVarName) 'inject the JSVarNAME
+                            lContent = lContent.Insert(lsranfang - 1, lJSVarName) 'inject the JSVarNAME
 
                             lsearchpos = lsranfang + lJSVarName.Length 'the script element is now shorter than before
                         Else
-                            lsearchpos += 2
+                            lsearchpos = lsrend + ":SAP_BW_TEXT]".Length
                         End If
                     End If
 
                 Else
-                    lsearchpos = lsrend
+                    lsearchpos = lsrend + ":SAP_BW_TEXT]".Length
                 End If
             End While
 
