@@ -8,21 +8,6 @@ Public Class T32TMigrationTests
         BExTrace.TrcBatch.Level = TraceLevel.Error
     End Sub
 
-    <Fact>
-    Public Sub AnUnquotedUrlInAScriptBeforeAnotherUrlDoesNotHang()
-        Dim lConverter As New T32TConverterIn10()
-        lConverter.TextIN = T32TConversionTests.cTemplate.Replace("</head>", _
-            "<script>open('<SAP_BW_URL CMD=""RESET"">'); var b = '<SAP_BW_URL CMD=""PROCESS_HELP_WINDOW"">';</script></head>")
-        Dim lDetails As IWADConversionDetails = lConverter
-        Dim lRun As Task = Task.Run(Sub()
-                                        For i As Integer = 1 To 12
-                                            lDetails.ExecuteStep(i)
-                                        Next
-                                    End Sub)
-        Assert.True(lRun.Wait(20000), "step 12 did not finish")
-        Assert.Equal(IWADConversion.EnumState.Executed, lDetails.ConvStep(T32TConverterIn10.EnumSteps.UNFOLDTEXTBWURL).State)
-    End Sub
-
     ''' <summary>Runs the steps up to Unfold Text BWURL (12) on a 3.x template and returns its text.</summary>
     Private Shared Function UnfoldTextBwUrl(ByVal iTemplate As String) As String
         Dim lConverter As New T32TConverterIn10()
@@ -34,6 +19,14 @@ Public Class T32TMigrationTests
         Assert.Equal(IWADConversion.EnumState.Executed, lDetails.ConvStep(T32TConverterIn10.EnumSteps.UNFOLDTEXTBWURL).State)
         Return lConverter.TextOut
     End Function
+
+    <Fact>
+    Public Sub AnUnquotedUrlInAScriptBeforeAnotherUrlDoesNotHang()
+        Dim lTemplate As String = T32TConversionTests.cTemplate.Replace("</head>", _
+            "<script>open('<SAP_BW_URL CMD=""RESET"">'); var b = '<SAP_BW_URL CMD=""PROCESS_HELP_WINDOW"">';</script></head>")
+        Dim lRun As Task(Of String) = Task.Run(Function() UnfoldTextBwUrl(lTemplate))
+        Assert.True(lRun.Wait(20000), "step 12 did not finish")
+    End Sub
 
     <Fact>
     Public Sub AResetItemSequenceWithALowercaseItemIsAnchored()
