@@ -111,6 +111,8 @@ Public Class J2TConversionTests
     Public Sub ARootThatDeclaresAPrefixGetsNoSecondDeclaration()
         Dim lDoc As XmlDocument = Converted("<bi:bisp xmlns:bi=""http://xml.sap.com/2005/01/bi/wad/bisp"">" & vbCrLf & cBi & "<bi:item name=""x""/></bi:bisp>")
         Assert.Equal("bi:bisp", lDoc.DocumentElement.Name)
+        lDoc = Converted("<bi:bisp xmlns:bi='http://xml.sap.com/2005/01/bi/wad/bisp'>" & vbCrLf & cBi & "<bi:item name=""x""/></bi:bisp>")
+        Assert.Equal("bi:bisp", lDoc.DocumentElement.Name)
     End Sub
 
     <Fact>

@@ -302,12 +302,12 @@ Namespace J2T
                     End If
                 End If
                 Dim lInsert As String = String.Concat("xmlns:", lPrefix, "=""", lName, """")
-                Dim lRx As New Regex(Regex.Escape("xmlns:" & lPrefix & "=""") & "([^""]*)""")
+                Dim lRx As New Regex(Regex.Escape("xmlns:" & lPrefix) & "\s*=\s*([""'])(.*?)\1")
                 Dim lm As Match = lRx.Match(lSearchPat)
                 If lm.Success Then
                     'check whether correct namespace string
-                    If lm.Groups(1).Value <> lName Then
-                        Message.MsgBox("Warning, nonmatching Namespace: Source: " & lm.Groups(1).Value & " <> " & lName, MsgBoxStyle.OkOnly, Nothing)
+                    If lm.Groups(2).Value <> lName Then
+                        Message.MsgBox("Warning, nonmatching Namespace: Source: " & lm.Groups(2).Value & " <> " & lName, MsgBoxStyle.OkOnly, Nothing)
                     End If
                 Else
                     lSearchPat &= " " & lInsert
