@@ -26,6 +26,9 @@ Public Class T32TMigrationTests
             "<script>open('<SAP_BW_URL CMD=""RESET"">'); var b = '<SAP_BW_URL CMD=""PROCESS_HELP_WINDOW"">';</script></head>")
         Dim lRun As Task(Of String) = Task.Run(Function() UnfoldTextBwUrl(lTemplate))
         Assert.True(lRun.Wait(20000), "step 12 did not finish")
+        lTemplate = T32TConversionTests.cTemplate.Replace("</head>", _
+            "<script><SAP_BW_URL CMD=""RESET""> var b = ""<SAP_BW_URL CMD=""PROCESS_HELP_WINDOW"">"";</script></head>")
+        Assert.Contains("var b = BISPJSVAR_BWURL_1_", UnfoldTextBwUrl(lTemplate))
     End Sub
 
     <Fact>
@@ -33,6 +36,9 @@ Public Class T32TMigrationTests
         Dim lOut As String = UnfoldTextBwUrl(T32TConversionTests.cTemplate.Replace("<p>", _
             "<p><a href=""<SAP_BW_URL CMD_1='cmd=reset_item&item=CHART_1'>"">r</a>"))
         Assert.Contains("<bi:item name=""__ANCHORID__1000"" type=""CL_RSR_WWW_ITEM_CHART""", lOut)
+        lOut = UnfoldTextBwUrl(T32TConversionTests.cTemplate.Replace("<p>", _
+            "<p><a href=""<SAP_BW_URL CMD_1='cmd=reset_item&multi=X'>"">r</a>"))
+        Assert.DoesNotContain("__ANCHORID__", lOut)
     End Sub
 
     <Fact>
@@ -63,6 +69,9 @@ Public Class T32TMigrationTests
             "<script>var b = ""<SAP_BW_TEXT PROGRAM=""P"" KEY=""K"">"";</script></head>"))
         Assert.Matches("<bi:javascriptvariable name=""BISPJSVAR_BWTEXT_1_[^""]+"">\s*<bi:text program=""P"" key=""K"" />", lOut)
         Assert.Contains("var b = ", lOut)
+        lOut = UnfoldTextBwUrl(T32TConversionTests.cTemplate.Replace("</head>", _
+            "<script><SAP_BW_TEXT PROGRAM=""P"" KEY=""A""> var b = ""<SAP_BW_TEXT PROGRAM=""P"" KEY=""B"">"";</script></head>"))
+        Assert.Matches("<bi:javascriptvariable name=""BISPJSVAR_BWTEXT_1_[^""]+"">\s*<bi:text program=""P"" key=""B"" />", lOut)
     End Sub
 
     <Fact>

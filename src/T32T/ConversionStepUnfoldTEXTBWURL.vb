@@ -2224,7 +2224,7 @@ Namespace T32T
             While lsearchpos >= 0 AndAlso lsearchpos < lContent.Length AndAlso lContent.IndexOf("[SAP_BW_URL:", lsearchpos) >= 0 AndAlso lContent.IndexOf(":SAP_BW_URL]", lsearchpos) > 0
                 lsranfang = lContent.IndexOf("[SAP_BW_URL:", lsearchpos)
                 lsrend = lContent.IndexOf(":SAP_BW_URL]", lsearchpos)
-                If lContent.Substring(lsranfang - 1).StartsWith("""[SAP_BW_URL:") AndAlso lContent.Substring(lsrend).StartsWith(":SAP_BW_URL]""") Then
+                If lsranfang > 0 AndAlso lContent.Substring(lsranfang - 1).StartsWith("""[SAP_BW_URL:") AndAlso lContent.Substring(lsrend).StartsWith(":SAP_BW_URL]""") Then
                     Dim lhead As Boolean = False
 
                     Dim lJSVarName As String
@@ -2346,7 +2346,7 @@ Namespace T32T
                 lsranfang = lContent.IndexOf("[SAP_BW_TEXT:", lsearchpos)
                 lsrend = lContent.IndexOf(":SAP_BW_TEXT]", lsearchpos)
                 'possible for this method has been already a replacement into the same script
-                If lContent.Substring(lsranfang - 1).StartsWith("""[SAP_BW_TEXT:") AndAlso lContent.Substring(lsrend).StartsWith(":SAP_BW_TEXT]""") Then
+                If lsranfang > 0 AndAlso lContent.Substring(lsranfang - 1).StartsWith("""[SAP_BW_TEXT:") AndAlso lContent.Substring(lsrend).StartsWith(":SAP_BW_TEXT]""") Then
                     Dim lhead As Boolean = False
 
                     Dim lJSVarName As String
