@@ -921,7 +921,9 @@ Namespace T32T
 
             Dim lListOfItems As New System.Collections.ArrayList
 
-            If lMultiTarget Then
+            If lItemName Is Nothing Then
+                ' A command without an ITEM parameter, e.g. cmd=reset_item&multi=X, names no item.
+            ElseIf lMultiTarget Then
                 lListOfItems = DetermineItemsInTreeByName(lItemName, iCommandXmlElement, True)
             Else
                 lListOfItems = DetermineItemsInTreeByName(lItemName, iCommandXmlElement, False)
