@@ -83,6 +83,9 @@ Public Class T32TStepTests
         lConverter.TextIN = "<bi:bisp>" & vbCrLf & "<html><body><p>x</p></body></html>" & vbCrLf & "</bi:bisp>"
         Assert.Equal(IWADConversion.EnumConversionResult.Success, lConverter.Convert())
         Assert.Single(Regex.Matches(lConverter.TextOut, "<bi:bisp"))
+        lConverter.TextIN = "<bi:bisp xmlns:bi='http://xml.sap.com/2005/01/bi/wad/bisp'>" & vbCrLf & "<html><body><p>x</p></body></html>" & vbCrLf & "</bi:bisp>"
+        lConverter.Convert()
+        Assert.Single(Regex.Matches(CType(lConverter, IWADConversionDetails).ConvStep(T32TConverterIn10.EnumSteps.INSERTROOT).TextOut, "xmlns:bi"))
     End Sub
 
     <Fact>

@@ -171,20 +171,20 @@ Namespace T32T
 
                 Dim sNamespaceSearch As String
 
-                ' The prefix is escaped so regex characters in it match literally. Group 1
-                ' captures the existing namespace value.
-                sNamespaceSearch = Regex.Escape("xmlns:" & sPrefix & "=""") & "([^""]*)" & """"
+                ' The prefix is escaped so regex characters in it match literally. Group 2
+                ' captures the existing namespace value, in either quote.
+                sNamespaceSearch = Regex.Escape("xmlns:" & sPrefix) & "\s*=\s*([""'])(.*?)\1"
 
                 oRegexExpression = New Regex(sNamespaceSearch)
                 Dim oNamespaceMatch As Match = oRegexExpression.Match(sTemplateStartTag)
 
                 If oNamespaceMatch.Success Then 'found a hit
-                    If oNamespaceMatch.Groups(1).Value <> sNamespace Then
+                    If oNamespaceMatch.Groups(2).Value <> sNamespace Then
                         ' On a mismatch the source declaration is kept and nothing is appended for
                         ' this prefix.
                         If Not BExTrace.TrcBatch.TraceError Then
                             Message.MsgBox("Warning, nonmatching Namespace: " _
-                                           & "Source: " & oNamespaceMatch.Groups(1).Value & " <> " & sNamespace, MsgBoxStyle.OkOnly, Nothing)
+                                           & "Source: " & oNamespaceMatch.Groups(2).Value & " <> " & sNamespace, MsgBoxStyle.OkOnly, Nothing)
                         End If
                     Else
                     End If

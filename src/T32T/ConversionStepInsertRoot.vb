@@ -105,13 +105,13 @@ Friend Class ConversionStepInsertRoot
 
             iHREF = "xmlns:" & iPrefix & "=""" & iSTWAD & """"
 
-            rgx2 = New Regex(Regex.Escape("xmlns:" & iPrefix & "=""") & "([^""]*)""")
+            rgx2 = New Regex(Regex.Escape("xmlns:" & iPrefix) & "\s*=\s*([""'])(.*?)\1")
             m2 = rgx2.Match(iPrefixString)
             ' An existing declaration is kept, and a different URI in it only triggers a warning in
             ' interactive runs. Only missing declarations are appended.
             If m2.Success Then
-                If m2.Groups(1).Value <> iSTWAD Then
-                    If Not CONVERSIONLOG.FromF AndAlso Not com.sap.bi.et.common.BExTrace.TrcBatch.TraceError Then MsgBox("Warning, nonmatching Namespace: Source: " & m2.Groups(1).Value & " <> " & iSTWAD)
+                If m2.Groups(2).Value <> iSTWAD Then
+                    If Not CONVERSIONLOG.FromF AndAlso Not com.sap.bi.et.common.BExTrace.TrcBatch.TraceError Then MsgBox("Warning, nonmatching Namespace: Source: " & m2.Groups(2).Value & " <> " & iSTWAD)
                 Else
                 End If
             Else
