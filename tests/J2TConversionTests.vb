@@ -113,6 +113,10 @@ Public Class J2TConversionTests
         Assert.Equal("bi:bisp", lDoc.DocumentElement.Name)
         lDoc = Converted("<bi:bisp xmlns:bi='http://xml.sap.com/2005/01/bi/wad/bisp'>" & vbCrLf & cBi & "<bi:item name=""x""/></bi:bisp>")
         Assert.Equal("bi:bisp", lDoc.DocumentElement.Name)
+        lDoc = Converted("<bi:bisp>" & vbCrLf & cBi & "<bi:item name=""x""/></bi:bisp>")
+        Assert.Equal(1, lDoc.GetElementsByTagName("bi:bisp").Count)
+        lDoc = Converted("<bi:bisp" & vbCrLf & " xmlns:bi=""http://xml.sap.com/2005/01/bi/wad/bisp"">" & vbCrLf & cBi & "<bi:item name=""x""/></bi:bisp>")
+        Assert.Equal("bi:bisp", lDoc.DocumentElement.Name)
     End Sub
 
     <Fact>

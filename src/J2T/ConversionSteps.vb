@@ -265,10 +265,10 @@ Namespace J2T
 
 
             ' Check if root exists at all
-            Dim lRex As Regex = New Regex("<bi:bisp\s([^>]*)>")
+            Dim lRex As Regex = New Regex("<bi:bisp(?=[\s/>])([^>]*)>")
             Dim lAdded As String
-            ' The whole text is wrapped in a new root only when no <bi:bisp followed by whitespace
-            ' is found.
+            ' The whole text is wrapped in a new root only when no <bi:bisp followed by whitespace, /
+            ' or > is found.
             If Not lRex.Match(lStep).Success Then
                 lAdded = lStep
                 lStep = String.Concat("<bi:bisp>" & vbNewLine, lStep, _
@@ -279,7 +279,7 @@ Namespace J2T
 
             ' Also matches the bare <bi:bisp> just inserted. Group 1 is the root's attribute text;
             ' declarations are appended to a copy of it.
-            lRex = New Regex("<bi:bisp(?=[ \t/>])([^>]*)>")
+            lRex = New Regex("<bi:bisp(?=[\s/>])([^>]*)>")
             lMatch = lRex.Match(lStep)
 
             Log.Debug.Assert(lMatch.Success, "No information provided", "")
