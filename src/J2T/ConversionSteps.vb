@@ -277,9 +277,8 @@ Namespace J2T
             End If
 
 
-            ' Also matches the bare <bi:bisp> just inserted. Group 1 is the root's attribute text;
-            ' declarations are appended to a copy of it.
-            lRex = New Regex("<bi:bisp(?=[\s/>])([^>]*)>")
+            ' lRex also matches the bare <bi:bisp> just inserted. Group 1 is the root's attribute
+            ' text; declarations are appended to a copy of it.
             lMatch = lRex.Match(lStep)
 
             Log.Debug.Assert(lMatch.Success, "No information provided", "")
