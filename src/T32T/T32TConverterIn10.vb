@@ -92,9 +92,9 @@ Namespace T32T
         Public mHashJSPPREFIXES As Hashtable
         Public Sub New()
             MyBase.New("Template 3.x Conversion  1.0", "CONVERT3X70")
-            Me.oOrderSteps = New Int32() {1, 2, 3, 4, 5, _
-                6, 7, 8, 9, 10, _
-                11, 13, 14}
+            Me.oOrderSteps = New Int32() {EnumSteps.MASKURLTEXT, EnumSteps.PREFIXMIMES, EnumSteps.ATTRIBSWRAP, EnumSteps.NAMESPACEBW, EnumSteps.INSERTROOT, _
+                EnumSteps.PARSEJSPDOC, EnumSteps.READXML, EnumSteps.XMLBIIT, EnumSteps.DETERMINEBASETYPE, EnumSteps.FOLDPARAMETERS, _
+                EnumSteps.HANDMADECOMMANDS, EnumSteps.MIGTRANSFORM1, EnumSteps.MIGTRANSFORM2}
             Me.oTraceSW = New TraceSwitch("WADT32TCONVERTER10IN", "Wad T3ConverterIn10 ( 3.x Template) ")
         End Sub
         Public ReadOnly Property TextOut() As String
@@ -153,74 +153,74 @@ Namespace T32T
         Protected Overrides Function GetConvStep(ByVal iNo As Integer) As IWADConversionStep
             Dim ReturnStep As ConversionStep = Nothing
             Select Case iNo
-                Case 1
+                Case EnumSteps.MASKURLTEXT
                     If mSteMASKURLTEXT Is Nothing Then
-                        mSteMASKURLTEXT = New ConversionStep1MaskURLText(1, Me.oDtaCONVERSIONSTEPS, Me.oTraceSW)
+                        mSteMASKURLTEXT = New ConversionStep1MaskURLText(EnumSteps.MASKURLTEXT, Me.oDtaCONVERSIONSTEPS, Me.oTraceSW)
                     End If
                     ReturnStep = mSteMASKURLTEXT
-                Case 2
+                Case EnumSteps.PREFIXMIMES
                     If mStePREFIXMIMES Is Nothing Then
-                        mStePREFIXMIMES = New ConversionStepPrefixMimes(2, Me.oDtaCONVERSIONSTEPS, Me.oTraceSW)
+                        mStePREFIXMIMES = New ConversionStepPrefixMimes(EnumSteps.PREFIXMIMES, Me.oDtaCONVERSIONSTEPS, Me.oTraceSW)
                     End If
                     ReturnStep = mStePREFIXMIMES
-                Case 3
+                Case EnumSteps.ATTRIBSWRAP
                     If mSteJSPATTRIBSWRAP Is Nothing Then
-                        mSteJSPATTRIBSWRAP = New ConversionStep1AttribsWrap(3, Me.oDtaCONVERSIONSTEPS, Me.oTraceSW)
+                        mSteJSPATTRIBSWRAP = New ConversionStep1AttribsWrap(EnumSteps.ATTRIBSWRAP, Me.oDtaCONVERSIONSTEPS, Me.oTraceSW)
                     End If
                     ReturnStep = mSteJSPATTRIBSWRAP
-                Case 4
+                Case EnumSteps.NAMESPACEBW
                     If mSteT3NAMESPACEBW Is Nothing Then
-                        mSteT3NAMESPACEBW = New ConversionStep2NamespaceBW(4, Me.oDtaCONVERSIONSTEPS, Me.oTraceSW)
+                        mSteT3NAMESPACEBW = New ConversionStep2NamespaceBW(EnumSteps.NAMESPACEBW, Me.oDtaCONVERSIONSTEPS, Me.oTraceSW)
                     End If
                     ReturnStep = mSteT3NAMESPACEBW
-                Case 5
+                Case EnumSteps.INSERTROOT
                     If mSteINSERTROOT Is Nothing Then
-                        mSteINSERTROOT = New ConversionStepInsertRoot(5, Me.oDtaCONVERSIONSTEPS, Me.oTraceSW)
+                        mSteINSERTROOT = New ConversionStepInsertRoot(EnumSteps.INSERTROOT, Me.oDtaCONVERSIONSTEPS, Me.oTraceSW)
                     End If
                     ReturnStep = mSteINSERTROOT
-                Case 6
+                Case EnumSteps.PARSEJSPDOC
                     If mStePARSEJSPDOC Is Nothing Then
-                        mStePARSEJSPDOC = New ConversionStepPARSEJSPDOC(6, Me.oDtaCONVERSIONSTEPS, Me.oTraceSW)
+                        mStePARSEJSPDOC = New ConversionStepPARSEJSPDOC(EnumSteps.PARSEJSPDOC, Me.oDtaCONVERSIONSTEPS, Me.oTraceSW)
                     End If
                     ReturnStep = mStePARSEJSPDOC
-                Case 7
+                Case EnumSteps.READXML
                     If mSteREADXML Is Nothing Then
-                        mSteREADXML = New ConversionStepREADXML(7, Me.oDtaCONVERSIONSTEPS, Me.oTraceSW)
+                        mSteREADXML = New ConversionStepREADXML(EnumSteps.READXML, Me.oDtaCONVERSIONSTEPS, Me.oTraceSW)
                     End If
                     ReturnStep = mSteREADXML
-                Case 8
+                Case EnumSteps.XMLBIIT
                     If mSteT32TConversionXMLBIIT Is Nothing Then
-                        mSteT32TConversionXMLBIIT = New ConversionStepXMLBIIt(8, Me.oDtaCONVERSIONSTEPS, Me.oTraceSW)
+                        mSteT32TConversionXMLBIIT = New ConversionStepXMLBIIt(EnumSteps.XMLBIIT, Me.oDtaCONVERSIONSTEPS, Me.oTraceSW)
                     End If
                     ReturnStep = mSteT32TConversionXMLBIIT
-                Case 9
+                Case EnumSteps.DETERMINEBASETYPE
                     If mSteT32TConversionDETERMINEBASETYPE Is Nothing Then
-                        mSteT32TConversionDETERMINEBASETYPE = New ConversionStepDetermineBasetype(9, Me.oDtaCONVERSIONSTEPS, Me.oTraceSW)
+                        mSteT32TConversionDETERMINEBASETYPE = New ConversionStepDetermineBasetype(EnumSteps.DETERMINEBASETYPE, Me.oDtaCONVERSIONSTEPS, Me.oTraceSW)
                     End If
                     ReturnStep = mSteT32TConversionDETERMINEBASETYPE
-                Case 10
+                Case EnumSteps.FOLDPARAMETERS
                     If mSteT32TConversionFOLDPARAMETERS Is Nothing Then
-                        mSteT32TConversionFOLDPARAMETERS = New ConversionStepFoldParameters(10, Me.oDtaCONVERSIONSTEPS, Me.oTraceSW)
+                        mSteT32TConversionFOLDPARAMETERS = New ConversionStepFoldParameters(EnumSteps.FOLDPARAMETERS, Me.oDtaCONVERSIONSTEPS, Me.oTraceSW)
                     End If
                     ReturnStep = mSteT32TConversionFOLDPARAMETERS
-                Case 11
+                Case EnumSteps.HANDMADECOMMANDS
                     If mSteT32TConversionHANDMADECOMMANDs Is Nothing Then
-                        mSteT32TConversionHANDMADECOMMANDs = New ConversionStepHandmadeCommands(11, Me.oDtaCONVERSIONSTEPS, Me.oTraceSW)
+                        mSteT32TConversionHANDMADECOMMANDs = New ConversionStepHandmadeCommands(EnumSteps.HANDMADECOMMANDS, Me.oDtaCONVERSIONSTEPS, Me.oTraceSW)
                     End If
                     ReturnStep = mSteT32TConversionHANDMADECOMMANDs
-                Case 12
+                Case EnumSteps.UNFOLDTEXTBWURL
                     If mSteT32TConversionUnfoldTEXTBWURL Is Nothing Then
-                        mSteT32TConversionUnfoldTEXTBWURL = New ConversionStepUnfoldTEXTBWURL(12, Me.oDtaCONVERSIONSTEPS, Me.oTraceSW)
+                        mSteT32TConversionUnfoldTEXTBWURL = New ConversionStepUnfoldTEXTBWURL(EnumSteps.UNFOLDTEXTBWURL, Me.oDtaCONVERSIONSTEPS, Me.oTraceSW)
                     End If
                     ReturnStep = mSteT32TConversionUnfoldTEXTBWURL
-                Case 13
+                Case EnumSteps.MIGTRANSFORM1
                     If mSteT32TConversionMIGTRANSFORM1 Is Nothing Then
-                        mSteT32TConversionMIGTRANSFORM1 = New ConversionStepMIGTRANSFORM1(13, Me.oDtaCONVERSIONSTEPS, Me.oTraceSW)
+                        mSteT32TConversionMIGTRANSFORM1 = New ConversionStepMIGTRANSFORM1(EnumSteps.MIGTRANSFORM1, Me.oDtaCONVERSIONSTEPS, Me.oTraceSW)
                     End If
                     ReturnStep = mSteT32TConversionMIGTRANSFORM1
-                Case 14
+                Case EnumSteps.MIGTRANSFORM2
                     If mSteT32TConversionMIGTRANSFORM2 Is Nothing Then
-                        mSteT32TConversionMIGTRANSFORM2 = New ConversionStepMIGTRANSFORM2(14, Me.oDtaCONVERSIONSTEPS, Me.oTraceSW)
+                        mSteT32TConversionMIGTRANSFORM2 = New ConversionStepMIGTRANSFORM2(EnumSteps.MIGTRANSFORM2, Me.oDtaCONVERSIONSTEPS, Me.oTraceSW)
                     End If
                     ReturnStep = mSteT32TConversionMIGTRANSFORM2
             End Select
