@@ -106,7 +106,7 @@ Namespace J2T
             lrstep = iInput
             liCount = 0
             lMatchc = Regex.Matches(lrstep, iInpat)
-            While lMatchc.Count > 0 And liCount < 100
+            While lMatchc.Count > 0 And liCount < cEndlesslimit
                 liCount = liCount + 1
                 ' The match is taken before the replace, so the log refers to the same leftmost
                 ' occurrence that Replace with count 1 rewrites.
@@ -237,7 +237,7 @@ Namespace J2T
             lrstep = iInput
             liCount = 0
             lMatchc = Regex.Matches(lrstep, iInpat)
-            While lMatchc.Count > 0 And liCount < 100
+            While lMatchc.Count > 0 And liCount < cEndlesslimit
                 liCount = liCount + 1
                 lMatch = lregJSPScripting.Match(lrstep, 0)
                 oCount = oCount + 1

@@ -56,7 +56,7 @@ Namespace T2JSP11
             lregJSPAttrib = New Regex(iInpat)
             lrstep = iInput
             liCount = 0
-            While lregJSPAttrib.Matches(lrstep).Count > 0 And liCount < 100
+            While lregJSPAttrib.Matches(lrstep).Count > 0 And liCount < cEndlesslimit
                 liCount = liCount + 1
                 lMatch = lregJSPAttrib.Match(lrstep, 0)
                 oCount = oCount + 1
@@ -124,7 +124,7 @@ Namespace T2JSP11
             lregJSPAttrib = New Regex(iInpat)
             lrstep = iInput
             liCount = 0
-            While lregJSPAttrib.Matches(lrstep).Count > 0 And liCount < 100
+            While lregJSPAttrib.Matches(lrstep).Count > 0 And liCount < cEndlesslimit
                 liCount = liCount + 1
                 lMatch = lregJSPAttrib.Match(lrstep, 0)
                 oCount = oCount + 1

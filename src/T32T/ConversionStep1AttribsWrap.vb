@@ -97,7 +97,7 @@ Namespace T32T
             lregJSPAttrib = New Regex(iInpat)
             lrstep = iInput
             liCount = 0
-            While lregJSPAttrib.Matches(lrstep).Count > 0 And liCount < 100
+            While lregJSPAttrib.Matches(lrstep).Count > 0 And liCount < cEndlesslimit
                 liCount = liCount + 1
                 lMatch = lregJSPAttrib.Match(lrstep, 0)
                 oCount = oCount + 1

@@ -109,7 +109,7 @@ Namespace T32T
             Dim lStart As Integer = 0
 
             i = 0 'limit for unknown loops
-            While mRegex.Matches(vOutput, lStart).Count > 0 And i < 100
+            While mRegex.Matches(vOutput, lStart).Count > 0 And i < cEndlesslimit
                 i += 1
                 mMatch = mRegex.Match(vOutput, lStart)
                 oCount += 1
@@ -129,7 +129,7 @@ Namespace T32T
             Dim vOutput As String = iInput
             Dim vItem As String
             i = 0 'limit for unknown loops
-            While mRegex.Matches(vOutput).Count > 0 And i < 100
+            While mRegex.Matches(vOutput).Count > 0 And i < cEndlesslimit
                 i += 1
                 mMatch = mRegex.Match(vOutput, 0)
                 oCount += 1

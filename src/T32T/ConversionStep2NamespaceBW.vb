@@ -104,7 +104,7 @@ Namespace T32T
             Dim mMatch As System.Text.RegularExpressions.Match
             Dim vOutput As String = iInput
             i = 0 'limit for unknown loops
-            While System.Text.RegularExpressions.Regex.Matches(vOutput, iInpat).Count > 0 And i < 100
+            While System.Text.RegularExpressions.Regex.Matches(vOutput, iInpat).Count > 0 And i < cEndlesslimit
                 i += 1
                 mMatch = mRegex.Match(vOutput, 0)
                 oCount += 1

@@ -255,7 +255,7 @@ Friend Class ConversionStepHandmadeCommands
         Dim rgx As New Regex(iInpat)
         Dim lStringToRep As String = iInput
         iCheckCount = 0
-        Do While rgx.Matches(lStringToRep).Count > 0 And iCheckCount < 100
+        Do While rgx.Matches(lStringToRep).Count > 0 And iCheckCount < cEndlesslimit
             iCheckCount += 1
             m = rgx.Match(lStringToRep, 0)
             Me.oCount += 1
@@ -273,7 +273,7 @@ Friend Class ConversionStepHandmadeCommands
         Dim lStringToRep As String = iInput
         Dim lNewString As String
         iCheckCount = 0
-        Do While rgx.Matches(lStringToRep).Count > 0 And iCheckCount < 100
+        Do While rgx.Matches(lStringToRep).Count > 0 And iCheckCount < cEndlesslimit
             iCheckCount += 1
             m = rgx.Match(lStringToRep, 0)
             Me.oCount += 1

@@ -69,7 +69,7 @@ Namespace T32T
 			lCount = 0
 			' Replaces one match per pass so each replacement is logged on its own. The cap stops
 			' after 100 replacements per call and leaves any further matches unchanged.
-			Do While (lReg.Matches(lResults).Count > 0) And (lCount < 100) 'only do a maximum of 100 cycles to avoid danger of locking up!
+			Do While (lReg.Matches(lResults).Count > 0) And (lCount < cEndlesslimit) 'only do a maximum of 100 cycles to avoid danger of locking up!
 				lCount = lCount + 1
 				' The match is taken before the replace, so the log gets the matched text and its
 				' position in the prior text.
@@ -97,7 +97,7 @@ Namespace T32T
 			
 			lResults = iInput
 			lCount = 0
-			Do While (lReg.Matches(lResults).Count > 0) And (lCount < 100) 'only do a maximum of 100 cycles to avoid danger of locking up!
+			Do While (lReg.Matches(lResults).Count > 0) And (lCount < cEndlesslimit) 'only do a maximum of 100 cycles to avoid danger of locking up!
 				lCount = lCount + 1
 				lMatch = lReg.Match(lResults, 0) 'to catch some info for recordstep
 				oCount = oCount + 1

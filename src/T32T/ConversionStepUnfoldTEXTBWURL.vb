@@ -2572,7 +2572,7 @@ Namespace T32T
 
             lres = iInput
             lloop = 0
-            While lregex.Matches(lres).Count > 0 And lloop < 100
+            While lregex.Matches(lres).Count > 0 And lloop < cEndlesslimit
                 lloop += 1
                 lm = lregex.Match(lres, 0)
                 oCount += 1
@@ -2614,7 +2614,7 @@ Namespace T32T
 
             lres = iInput
             lloop = 0
-            While lregex.Matches(lres).Count > 0 And lloop < 100
+            While lregex.Matches(lres).Count > 0 And lloop < cEndlesslimit
                 lloop += 1
                 lm = lregex.Match(lres, 0)
                 oCount += 1
