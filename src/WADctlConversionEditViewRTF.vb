@@ -410,7 +410,6 @@ Public Class WADctlConversionEditViewRTF
 
     'start a new timer with every new edit.
     Private Sub RTFEditVerify()
-        Const Case1 As Integer = 1
         Dim sSimulate As String
         Dim iRet As BISPParseMain.ParseResults = ParseAndAnalyseXX(oMyTemplate, ocxRTFHTML.Text, sSimulate)
         Dim oDlgDiff As WADdlgConversionDiff
@@ -423,7 +422,7 @@ Public Class WADctlConversionEditViewRTF
                 If oDlgDiff.sOrig = Nothing Then
                     oDlgDiff.sOrig = oDlgDiff.sEdit
                 End If
-                If Case1 = CType(WADDialogStarter.ShowDialog(oDlgDiff, Me, Nothing, Nothing), Integer) Then
+                If WADDialogStarter.ShowDialog(oDlgDiff, Me, Nothing, Nothing) = Windows.Forms.DialogResult.OK Then
                     ocxRTFHTML.Text = sSimulate
                     lblError.Text = WADText("855", "No Errors Detected")
                     pnlBottomMessages.BackColor = SystemColors.Window
@@ -529,9 +528,9 @@ Public Class WADctlConversionEditViewRTF
             oDlgDiff.sEdit = ictlEVRTF.ocxRTFHTML.Text
             oDlgDiff.sParse = oParsedString
             oDlgDiff.sOrig = ictlEVRTF.oStringOrig
-            ' The diff dialog result 1 accepts the converted text; anything else leaves the
+            ' OK from the diff dialog accepts the converted text; anything else leaves the
             ' template unloaded.
-            If 1 <> CInt(WADDialogStarter.ShowDialog(oDlgDiff, ictlEVRTF, Nothing, Nothing)) Then
+            If WADDialogStarter.ShowDialog(oDlgDiff, ictlEVRTF, Nothing, Nothing) <> Windows.Forms.DialogResult.OK Then
                 Return False
             End If
         End If

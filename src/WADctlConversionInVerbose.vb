@@ -5,8 +5,8 @@ Imports com.sap.bi.et.wad.conv.J2T
 
 
 ''' <summary>
-''' Debug panel that runs the conversion steps one by one. The numbers passed to ExecuteStep follow
-''' the step labels on the form, with 7 for the XML parse.
+''' Debug panel that runs the conversion steps one by one. The steps passed to ExecuteStep follow
+''' the step labels on the form, with PARSEJSPDOC for the XML parse.
 ''' </summary>
 Public Class WADctlConversionInVerbose
     Inherits com.sap.bi.et.wad.ui.Forms.UserControl
@@ -25,7 +25,7 @@ Public Class WADctlConversionInVerbose
     End Property
 
     Private Sub btnExecJSPTaglib_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExecJSPTaglib.Click
-        ConverterIn10.ExecuteStep(1)
+        ConverterIn10.ExecuteStep(J2TConverterIn10.EnumSteps.JSPTAGLIB)
         ' DataSource is cleared first because WinForms does not allow Items to be changed while a
         ' DataSource is bound.
         cmbJSPPREFIXES.DataSource = Nothing
@@ -39,7 +39,7 @@ Public Class WADctlConversionInVerbose
     End Sub
 
     Private Sub btnExecAttrib_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bntExecAttrib.Click
-        ConverterIn10.ExecuteStep(2)
+        ConverterIn10.ExecuteStep(J2TConverterIn10.EnumSteps.ATTRIBSWRAP)
     End Sub
 
     Private Sub btnJSPDetailed_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnJSPDetailed.Click
@@ -78,7 +78,7 @@ Public Class WADctlConversionInVerbose
     End Sub
 
     Private Sub btnExecJSPDIRECTIVES_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExecJSPDIRECTIVES.Click
-        ConverterIn10.ExecuteStep(4)
+        ConverterIn10.ExecuteStep(J2TConverterIn10.EnumSteps.JSPDIRECTIVES)
     End Sub
 
     Private Sub btnDetailJSDIRECTIVES_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDetailJSPDirectives.Click
@@ -86,7 +86,7 @@ Public Class WADctlConversionInVerbose
     End Sub
 
     Private Sub btnExecJSPCOMMENTS_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExecJSPCOMMENTS.Click
-        ConverterIn10.ExecuteStep(3)
+        ConverterIn10.ExecuteStep(J2TConverterIn10.EnumSteps.JSPCOMMENTS)
     End Sub
 
     Private Sub btnDetailJSCOMMENTS_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDetailJSPCOMMENTS.Click
@@ -94,7 +94,7 @@ Public Class WADctlConversionInVerbose
     End Sub
 
     Private Sub btnExecJSPSCRIPTINGELEMENTS_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExecJSPSCRIPTINGELEMENTS.Click
-        ConverterIn10.ExecuteStep(5)
+        ConverterIn10.ExecuteStep(J2TConverterIn10.EnumSteps.JSPSCRIPTINGELEMENTS)
     End Sub
 
     Private Sub btnDetailJSPSCRIPTINGELEMENTS_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDetailJSPSCRIPTINGELEMENTS.Click
@@ -103,7 +103,7 @@ Public Class WADctlConversionInVerbose
 
     Private Sub btnExecINSERTROOT_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExecInsertRoot.Click
         ' Step 6 is the one labelled "6. Header Conversion".
-        ConverterIn10.ExecuteStep(6)
+        ConverterIn10.ExecuteStep(J2TConverterIn10.EnumSteps.INSERTROOT)
     End Sub
 
     Private Sub btnDetailINSERTROOT_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDetailInsertROOT.Click
@@ -116,7 +116,7 @@ Public Class WADctlConversionInVerbose
     End Sub
 
     Private Sub btnEXECParse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnEXECParse.Click
-        ConverterIn10.ExecuteStep(7)
+        ConverterIn10.ExecuteStep(J2TConverterIn10.EnumSteps.PARSEJSPDOC)
     End Sub
 
     Private Sub btnDiffJSPTaglib_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDiffJSPTaglib.Click

@@ -51,7 +51,7 @@ Friend Class WADctlConversionLineVerbose
         lblRes.ImageList = BExSharedImageList.SmallImageList
         ' The busy icon is set and both labels repainted before ExecuteStep, because Windows Forms
         ' would otherwise only paint after this handler returns.
-        lblRes.ImageIndex = 528
+        lblRes.ImageIndex = BExSharedImageList.enumSmallImageList.IntermediateOrLoadingProgess
         lblRes.Refresh()
         Refresh()
         oConverterIn.ExecuteStep(mConversionStep.StepNO)
@@ -130,18 +130,18 @@ Friend Class WADctlConversionLineVerbose
         lblRes.ImageList = BExSharedImageList.SmallImageList
         Select Case mConversionStep.State
             Case IWADConversion.EnumState.Aborted
-                lblRes.ImageIndex = 529
+                lblRes.ImageIndex = BExSharedImageList.enumSmallImageList.Error_
             Case IWADConversion.EnumState.Initial
-                lblRes.ImageIndex = 41
+                lblRes.ImageIndex = BExSharedImageList.enumSmallImageList.NoOp
             Case IWADConversion.EnumState.Rewound
-                lblRes.ImageIndex = 118
+                lblRes.ImageIndex = BExSharedImageList.enumSmallImageList.Source_Rewind
             Case IWADConversion.EnumState.Executed
-                lblRes.ImageIndex = 525
+                lblRes.ImageIndex = BExSharedImageList.enumSmallImageList.RunToCursor
             Case IWADConversion.EnumState.Executing
-                lblRes.ImageIndex = 528
+                lblRes.ImageIndex = BExSharedImageList.enumSmallImageList.IntermediateOrLoadingProgess
             ' Any state not listed gets a fallback icon.
             Case Else
-                lblRes.ImageIndex = 70
+                lblRes.ImageIndex = BExSharedImageList.enumSmallImageList.UnknownCommand
         End Select
 
     End Sub
