@@ -69,10 +69,10 @@ Partial Public Class FrmConversionStepDetail
 
         ' The same APOS and LEN are applied to all four texts, but the tooltip notes they match
         ' only the prior-step text.
-        rtfSetCursor(Me.rtfPRIOR, CInt(row.APOS), CInt(row.LEN))
-        rtfSetCursor(Me.rtfCURRENT, CInt(row.APOS), CInt(row.LEN))
-        rtfSetCursor(Me.rtfINPUT, CInt(row.APOS), CInt(row.LEN))
-        rtfSetCursor(Me.rtfOUTPUT, CInt(row.APOS), CInt(row.LEN))
+        rtfSetCursor(Me.rtfPRIOR, row.APOS, row.LEN)
+        rtfSetCursor(Me.rtfCURRENT, row.APOS, row.LEN)
+        rtfSetCursor(Me.rtfINPUT, row.APOS, row.LEN)
+        rtfSetCursor(Me.rtfOUTPUT, row.APOS, row.LEN)
 
 
     End Sub

@@ -32,12 +32,10 @@ Public Class WADConverterFactory
     Private Shared Function CreateConverter(ByVal iType As EnumWADOutputConversions) As IWADConversion
         Dim index As Integer = CType(iType, Integer)
         If index >= 0 AndAlso smOutputConverterTypes.Length > index Then
-            Dim myNewConverter As IWADConversion
             Dim myConvertertype As Type
             myConvertertype = smOutputConverterTypes(index)
             ' Each listed type needs a parameterless constructor.
-            myNewConverter = CType(myConvertertype.GetConstructor(Type.EmptyTypes).Invoke(New Object() {}), IWADConversion)
-            Return myNewConverter
+            Return CType(myConvertertype.GetConstructor(Type.EmptyTypes).Invoke(New Object() {}), IWADConversion)
         End If
         Return Nothing
     End Function

@@ -95,8 +95,7 @@ Public Class WADOutputFormat
     Public Shared Function FilterIndex2OutputFormat(ByVal iInteger As Integer) As EnumFormats
         ' Undefined values, such as 7 or a negative index, fall back to BISPUTF8.
         If System.Enum.IsDefined(GetType(EnumFormats), iInteger) Then
-            Dim s As EnumFormats = CType(iInteger, EnumFormats)
-            Return s
+            Return CType(iInteger, EnumFormats)
         End If
         Return EnumFormats.BISPUTF8
     End Function

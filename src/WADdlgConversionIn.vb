@@ -138,9 +138,7 @@ Partial Public Class WADdlgConversionIn
     End Sub
 
     Private Sub SetStatusBar(ByVal iMsg As String) Handles oConverterIn10.StatusBar
-        Dim strMsg As String
-        strMsg = iMsg
-        Me.StatusBar1.Text = strMsg
+        Me.StatusBar1.Text = iMsg
         Me.StatusBar1.Refresh()
         ' DoEvents lets the status text repaint while the conversion holds the UI thread, and it
         ' also lets queued clicks run before the conversion returns; the detailed-view menu is off

@@ -30,7 +30,6 @@ Namespace J2T
 
             ResetList()
 
-            Dim lret As Boolean
 
 
             '0 Init Substep 1 Fixgaps
@@ -72,8 +71,7 @@ Namespace J2T
 
             oTextOut = lText
             oState = IWADConversion.EnumState.Executed
-            lret = True
-            Return lret
+            Return True
 
         End Function
         ''' <summary>
@@ -172,7 +170,6 @@ Namespace J2T
 
             ResetList()
 
-            Dim lret As Boolean
 
 
             '0 Init Substep 1 Fixgaps
@@ -208,8 +205,7 @@ Namespace J2T
 
             oTextOut = lText
             oState = IWADConversion.EnumState.Executed
-            lret = True
-            Return lret
+            Return True
 
         End Function
         Private Sub RecordEntry(ByVal iCount As Integer, ByVal lPrior As String, ByVal lStep As String, ByVal iMatch As Match, ByVal iComment As String)

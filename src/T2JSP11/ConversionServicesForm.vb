@@ -81,7 +81,6 @@ Namespace T2JSP11
         Friend Overrides Function Execute() As Boolean
 
             ResetList()
-            Dim lret As Boolean
 
             '0 Init Substep 1 Fixgaps
 
@@ -102,8 +101,7 @@ Namespace T2JSP11
 
             oTextOut = lText
             oState = IWADConversion.EnumState.Executed
-            lret = True
-            Return lret
+            Return True
 
         End Function
         Private Sub RecordEntry(ByVal iCount As Integer, ByVal lPrior As String, ByVal lStep As String, ByVal iMatch As Match, ByVal iComment As String)

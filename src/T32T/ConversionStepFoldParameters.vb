@@ -127,8 +127,7 @@ Namespace T32T
                         (iItemNode.LocalName = "templateproperties" OrElse iItemNode.LocalName.Equals("templateproperties")) Then lBasetype = "TEMPLATE_PARAMETERS"
             End If
             For Each XNode In XNodesParam
-                Dim vtoms As New T32ParamNode(XNode, lBasetype)
-                paramChain.Add(vtoms)
+                paramChain.Add(New T32ParamNode(XNode, lBasetype))
             Next
             'remove <bi:param> from item
             For Each XNode In XNodesParam

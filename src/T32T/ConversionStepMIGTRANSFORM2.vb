@@ -410,8 +410,7 @@ Namespace T32T
             End If
             If lRetString.EndsWith("--&gt;") Then
                 Dim lIndexOf As Integer = lRetString.LastIndexOf("--&gt;")
-                Dim lRetString2 As String = lRetString.Substring(0, lIndexOf)
-                lRetString = lRetString2 & "*/"
+                lRetString = lRetString.Substring(0, lIndexOf) & "*/"
             End If
             Return lRetString
         End Function

@@ -1044,12 +1044,11 @@ Namespace T32T
                     If Not lNameOfItem Is Nothing OrElse Not lNameOfItem Is String.Empty Then
 
                         If iMultiple Then
-                            Dim lTempItemString As String = iItemName
                             ' In multi mode every non-empty piece between the * signs must occur
                             ' in the name (case-sensitive), and the first occurrences must come in
                             ' strictly rising order. Example: "TAB*_1" matches "TABLE_1" (0, then
                             ' 5) but not "X_1TAB". "*" alone matches every non-temporary item.
-                            Dim lArrList() As String = lTempItemString.Split(CChar("*"))
+                            Dim lArrList() As String = iItemName.Split(CChar("*"))
                             Dim lIsItem As Boolean = True
                             Dim lItemCaptureString As String
                             Dim lIntList As New ArrayList
@@ -1925,7 +1924,7 @@ Namespace T32T
             If iAT.Name = "value" AndAlso _
                             iAT.OwnerElement.LocalName = "param" AndAlso _
                             iAT.OwnerElement.NamespaceURI = "http://xml.sap.com/2005/01/bi/wad/bisp" Then
-                latel = CType(iAT.OwnerElement, Xml.XmlElement)
+                latel = iAT.OwnerElement
                 iAT.Value = "" ' original value goes to bi:text
             Else
                 latel = iAT.OwnerElement.OwnerDocument.CreateElement("bi", "attribute", "http://xml.sap.com/2005/01/bi/wad/bisp")
