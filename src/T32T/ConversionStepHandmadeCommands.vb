@@ -197,11 +197,11 @@ Friend Class ConversionStepHandmadeCommands
                   "attribute", "http://xml.sap.com/2005/01/bi/wad/bisp")
         iAT.OwnerElement.InsertBefore(elCmd, iAT.OwnerElement.FirstChild)
 
-        Dim fooCom As XmlNode = iAT.OwnerElement.OwnerDocument.CreateComment( _
+        Dim lComment As XmlNode = iAT.OwnerElement.OwnerDocument.CreateComment( _
             " MANUALWORK: Created for Attribute: which looks like a comment: " _
              & " " & iAT.Name & "=" & """" & iAT.Value & """")
         ' Also inserted at the front, so it lands before the bi:attribute element inserted above.
-        iAT.OwnerElement.InsertBefore(fooCom, iAT.OwnerElement.FirstChild)
+        iAT.OwnerElement.InsertBefore(lComment, iAT.OwnerElement.FirstChild)
 
         elCmd.SetAttribute("name", iAT.Name)
         Dim elCMDNew As XmlElement
@@ -259,9 +259,9 @@ Friend Class ConversionStepHandmadeCommands
             iCheckCount += 1
             m = rgx.Match(lStringToRep, 0)
             Me.oCount += 1
-            Dim lPerviousString As String = lStringToRep
+            Dim lPreviousString As String = lStringToRep
             lStringToRep = rgx.Replace(lStringToRep, iRepat, 1, 0)
-            RecordEntry(Me.oCount, lPerviousString, lStringToRep, m, "bi:jspattribute & " & m.Value)
+            RecordEntry(Me.oCount, lPreviousString, lStringToRep, m, "bi:jspattribute & " & m.Value)
         Loop
         Return lStringToRep
     End Function
@@ -277,7 +277,7 @@ Friend Class ConversionStepHandmadeCommands
             iCheckCount += 1
             m = rgx.Match(lStringToRep, 0)
             Me.oCount += 1
-            Dim lPerviousString As String = lStringToRep
+            Dim lPreviousString As String = lStringToRep
 
             If m.Success Then
                 lStringToRep = lStringToRep.Remove(m.Index, m.Length)
@@ -287,7 +287,7 @@ Friend Class ConversionStepHandmadeCommands
             End If
             lStringToRep = rgx.Replace(lStringToRep, iRepat, 1, 0)
 
-            RecordEntry(Me.oCount, lPerviousString, lStringToRep, m, "bi:jspattribute & " & m.Value)
+            RecordEntry(Me.oCount, lPreviousString, lStringToRep, m, "bi:jspattribute & " & m.Value)
         Loop
         Return lStringToRep
     End Function

@@ -316,7 +316,7 @@ Namespace T32T
 			Dim loXmlNode As System.Xml.XmlNode
 			Dim loparent As XmlElement
 			Dim lsitemid As String
-			Dim lsparamname As String
+			Dim lsitemname As String
 			Dim ls_templateid As String
 			Dim ls_typeforchartitem As String
 
@@ -327,18 +327,18 @@ Namespace T32T
 
 				Dim loXmlElement As XmlElement
 				For Each loXmlNode In loXmlNodeList
-					lsparamname = ""
+					lsitemname = ""
 					lsitemid = ""
 					ls_typeforchartitem = ""
 					If TypeOf loXmlNode Is XmlElement Then
 						loXmlElement = CType(loXmlNode, XmlElement)
 						loparent = CType(loXmlElement.ParentNode, XmlElement)
-						lsparamname = loparent.GetAttribute("name")
-						If Not lsparamname.ToUpper.StartsWith("__ANCHORID") Then
+						lsitemname = loparent.GetAttribute("name")
+						If Not lsitemname.ToUpper.StartsWith("__ANCHORID") Then
 							lsitemid = loXmlElement.GetAttribute("value")
 
-							If Not (lsparamname Is Nothing) AndAlso (lsparamname IsNot String.Empty) AndAlso Not (lsitemid Is Nothing) AndAlso lsitemid IsNot String.Empty Then
-								Converter.AddLibraryItem(lsparamname, lsitemid)
+							If Not (lsitemname Is Nothing) AndAlso (lsitemname IsNot String.Empty) AndAlso Not (lsitemid Is Nothing) AndAlso lsitemid IsNot String.Empty Then
+								Converter.AddLibraryItem(lsitemname, lsitemid)
 								Converter.ContainsRWI = True
 							End If
 
@@ -533,12 +533,12 @@ Namespace T32T
 						Dim lipads(ptblobinfo.Count - 1) As Integer
 						Dim ltbi As RSZW_BLOBINFO
 						For Each ltbi In ptblobinfo
-							Dim liret, lipad, lilen As Integer
+							Dim lipad, lirem, lilen As Integer
 							lilen = CType(ltbi.BLOBLEN, Integer)
-							lipad = (lilen) Mod 255
-							liret = 255 - lipad
-							lipads(ptblobinfo.IndexOf(ltbi)) = liret
-							llen += lilen + liret
+							lirem = (lilen) Mod 255
+							lipad = 255 - lirem
+							lipads(ptblobinfo.IndexOf(ltbi)) = lipad
+							llen += lilen + lipad
 						Next
 						' The blob data lines are concatenated in table order. Anything beyond the
 						' summed padded length is ignored.

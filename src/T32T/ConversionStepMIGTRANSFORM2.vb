@@ -476,9 +476,9 @@ Namespace T32T
                     ' Every value is listed in the warning, even when no item with that key is
                     ' found in the template.
                     lTempItemid.Add(lTempName)
-                    Dim lRWINodeList As XmlNode = iXmlElement.SelectSingleNode("//bi:item[@name=""" & strSearchString & """]", WADConst.BINamespaceManager.xmlnsmgr)
-                    If Not lRWINodeList Is Nothing AndAlso TypeOf (lRWINodeList) Is XmlElement Then
-                        Dim lItemElement As XmlElement = CType(lRWINodeList, XmlElement)
+                    Dim lItemNode As XmlNode = iXmlElement.SelectSingleNode("//bi:item[@name=""" & strSearchString & """]", WADConst.BINamespaceManager.xmlnsmgr)
+                    If Not lItemNode Is Nothing AndAlso TypeOf (lItemNode) Is XmlElement Then
+                        Dim lItemElement As XmlElement = CType(lItemNode, XmlElement)
                         Dim lTmp As String = lItemElement.GetAttribute("webitem")
                         ' An existing non-empty webitem is kept and not overwritten.
                         If String.IsNullOrEmpty(lTmp) Then

@@ -76,11 +76,11 @@ Namespace T32T
 				lMatch = lReg.Match(lResults, 0) 'to catch some info for recordstep
 				' Nothing here resets oCount, so it keeps counting across all four patterns.
 				oCount = oCount + 1
-				Dim i As String
-				i = lResults
+				Dim lPrior As String
+				lPrior = lResults
 				lResults = lReg.Replace(lResults, iRepat, 1)
 
-				RecordEntry(oCount, i, lResults, lMatch, "bi:jspattribute & " & lMatch.Value)
+				RecordEntry(oCount, lPrior, lResults, lMatch, "bi:jspattribute & " & lMatch.Value)
 			Loop
 			Return lResults
 		End Function
@@ -101,8 +101,8 @@ Namespace T32T
 				lCount = lCount + 1
 				lMatch = lReg.Match(lResults, 0) 'to catch some info for recordstep
 				oCount = oCount + 1
-				Dim i As String
-				i = lResults
+				Dim lPrior As String
+				lPrior = lResults
 				If lMatch.Success Then
 					lResults = lResults.Remove(lMatch.Index, lMatch.Length)
 					Dim lRepatENC As String
@@ -111,7 +111,7 @@ Namespace T32T
 				End If
 				lResults = lReg.Replace(lResults, iRepat, 1)
 
-				RecordEntry(oCount, i, lResults, lMatch, "bi:jspattribute & " & lMatch.Value)
+				RecordEntry(oCount, lPrior, lResults, lMatch, "bi:jspattribute & " & lMatch.Value)
 			Loop
 			Return lResults
 		End Function

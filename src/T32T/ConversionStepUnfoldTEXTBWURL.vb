@@ -147,7 +147,7 @@ Namespace T32T
             lcurXmlDoc.LoadXml(Me.oTextOut)
             ' Looks for the SET_FILTER and SET_DATAPROVIDER_PROPERTIES siblings created by the
             ' previous pass.
-            Me.cleanUpTheMess(lcurXmlDoc.DocumentElement)
+            Me.CondenseResetDataProviderCommands(lcurXmlDoc.DocumentElement)
 
             Me.oTextOut = lcurXmlDoc.ToIndentString
 
@@ -156,7 +156,7 @@ Namespace T32T
             Return lRet
         End Function
 
-        Private Sub cleanUpTheMess(ByRef iXmlElement As Xml.XmlElement)
+        Private Sub CondenseResetDataProviderCommands(ByRef iXmlElement As Xml.XmlElement)
             Dim lXmlelement As Xml.XmlElement
             Dim lNode As Xml.XmlNode
             Dim llistOfResetCommands As Xml.XmlNodeList
@@ -553,13 +553,13 @@ Namespace T32T
 
             Dim lChild As Xml.XmlNode
             Dim lChildXmlElement As Xml.XmlElement
-            Dim lCopedChildXmlElement As Xml.XmlElement
+            Dim lCopiedChildXmlElement As Xml.XmlElement
 
             For Each lChild In iToCloneXmlElement.ChildNodes
                 If TypeOf lChild Is Xml.XmlElement Then
                     lChildXmlElement = CType(lChild, Xml.XmlElement)
-                    lCopedChildXmlElement = CloneXmlElementDeep(lChildXmlElement)
-                    lNewXmlElement.AppendChild(lCopedChildXmlElement)
+                    lCopiedChildXmlElement = CloneXmlElementDeep(lChildXmlElement)
+                    lNewXmlElement.AppendChild(lCopiedChildXmlElement)
                 End If
             Next
 
@@ -695,10 +695,10 @@ Namespace T32T
                 Dim liIsFilter As Boolean = False
                 Dim lCMDisPresent As Boolean = False
                 Dim lIsItem As Boolean = False
-                Dim lIsLdoc As Boolean = False
+                Dim lIsDataProvider As Boolean = False
                 Dim lMulti As Boolean = False
                 Dim lHasItemParam As Boolean = False
-                Dim lRDProvers As Boolean = False
+                Dim lHasDataProviderParam As Boolean = False
                 Dim lName As String
                 Dim lType As String
                 lType = iCommandXmlElement.GetAttribute("type")
@@ -730,7 +730,7 @@ Namespace T32T
                                 Exit While
                             End If
                             If lName.ToUpper.Equals("DATA_PROVIDER") Then
-                                lRDProvers = True
+                                lHasDataProviderParam = True
                             End If
                             If lName.ToUpper.Equals("ITEM") Then
                                 lHasItemParam = True
@@ -751,12 +751,12 @@ Namespace T32T
                 ' SET_FILTER. Example: DATA_PROVIDER=DP1 followed by FILTER_X=A gives
                 ' RESET_DATA_PROVIDER, because DATA_PROVIDER was seen before the scan stopped at
                 ' the filter. A command with neither of these keeps its type unchanged.
-                If lRDProvers Then
+                If lHasDataProviderParam Then
                     If lHasItemParam Then
                         lIsItem = True
                     Else
                         ' data provider without item: data provider command
-                        lIsLdoc = True
+                        lIsDataProvider = True
                     End If
                 ElseIf lHasItemParam Then
                     lIsItem = True
@@ -774,7 +774,7 @@ Namespace T32T
                 ElseIf lIsItem Then
                     iCommandXmlElement.SetAttribute("type", "RESET_ITEM")
                     Me.MaskItemParameters(iCommandXmlElement, lMulti)
-                ElseIf lIsLdoc Then
+                ElseIf lIsDataProvider Then
                     iCommandXmlElement.SetAttribute("type", "RESET_DATA_PROVIDER")
                 ElseIf liIsFilter Then
                     iCommandXmlElement.SetAttribute("type", "SET_FILTER")
@@ -950,14 +950,14 @@ Namespace T32T
                     lTypeOfItem = LXmlElementCopy.GetAttribute("type")
 
                     If Not lTypeOfItem Is Nothing OrElse lTypeOfItem.Equals(String.Empty) Then
-                        Dim ltest1 As Integer
+                        Dim lHasAnchorId As Integer
                         If lAnchorId Is Nothing AndAlso Not lAnchorId Is String.Empty Then
-                            ltest1 = 0
+                            lHasAnchorId = 0
                         Else
-                            ltest1 = 1
+                            lHasAnchorId = 1
                         End If
 
-                        Log.Debug.Assert(CBool(ltest1), "No information provided", "")
+                        Log.Debug.Assert(CBool(lHasAnchorId), "No information provided", "")
 
                         ' Every temporary copy is named "__ANCHORID__" followed by that ID, e.g.
                         ' __ANCHORID__1000, and keeps the type of the matched item.
@@ -1027,8 +1027,8 @@ Namespace T32T
                 If TypeOf lXmlItem Is Xml.XmlElement Then
                     Dim lItem As Xml.XmlElement = CType(lXmlItem, Xml.XmlElement)
                     Dim lIsPartOfRelevantBranch As Boolean = False
-                    Dim lNameOfItem As String = lItem.GetAttribute("__temporary")
-                    If lNameOfItem.ToUpper.Equals("X") Then
+                    Dim lTemporary As String = lItem.GetAttribute("__temporary")
+                    If lTemporary.ToUpper.Equals("X") Then
                         Continue For
                     End If
 
@@ -1479,7 +1479,7 @@ Namespace T32T
                         Dim lNewCommand As Xml.XmlElement = Nothing
 
                         Dim lCurParamElement As Xml.XmlElement
-                        Dim lCurChildNextSibling As Xml.XmlNode
+                        Dim lNewParent As Xml.XmlNode
                         Dim lCurBispParamName As String 'name of a bi:param tag
                         Dim lCurBispParamValue As String 'value of a bi:param tag
 
@@ -1495,11 +1495,11 @@ Namespace T32T
                                 lBismChildElement = CType(lGrandChild, Xml.XmlElement)
                                 ' Once a cmd_N parameter has been found, every later element child
                                 ' of the same command is queued to move into the new command.
-                                lCurChildNextSibling = lNewCommand
+                                lNewParent = lNewCommand
 
                                 If lMoveState Then
                                     Log.Trace.Assert(Not lNewCommand Is Nothing, "No information provided")
-                                    Me.markElementForMove(lBismChildElement, lCurChildNextSibling)
+                                    Me.markElementForMove(lBismChildElement, lNewParent)
                                 Else
 
                                     lCurParamElement = CType(lGrandChild, Xml.XmlElement)
@@ -1514,9 +1514,9 @@ Namespace T32T
                                         ' The pattern is not anchored and ignores case. cmd_1,
                                         ' CMD_12 and also a name such as XCMD_3 all start a new
                                         ' command.
-                                        Dim lBispCommandMatchString As New System.Text.RegularExpressions.Regex("(?i)cmd_([\d]+)")
+                                        Dim lBispCommandMatchRegex As New System.Text.RegularExpressions.Regex("(?i)cmd_([\d]+)")
                                         Dim lItemMatch As Text.RegularExpressions.Match
-                                        lItemMatch = lBispCommandMatchString.Match(lCurBispParamName, 0)
+                                        lItemMatch = lBispCommandMatchRegex.Match(lCurBispParamName, 0)
 
                                         If lItemMatch.Success Then
                                             Log.Debug.Assert(lMoveState = False, "No information provided", "")
@@ -1790,15 +1790,15 @@ Namespace T32T
         ''' the real work routine for any object.</remarks>
         Private Sub SAPBWTEXTInAttributes(ByVal iel As XmlElement)
             Dim lAt As XmlAttribute
-            Dim lozi As XmlNode
+            Dim lNode As XmlNode
 
             For Each lAt In iel.Attributes
                 Call SAPBWTEXTInAttribute(lAt)
             Next
 
-            For Each lozi In iel.ChildNodes
-                If TypeOf lozi Is XmlElement Then
-                    Call SAPBWTEXTInAttributes(CType(lozi, XmlElement))
+            For Each lNode In iel.ChildNodes
+                If TypeOf lNode Is XmlElement Then
+                    Call SAPBWTEXTInAttributes(CType(lNode, XmlElement))
                 End If
             Next
 
@@ -1806,9 +1806,9 @@ Namespace T32T
             ' visit finds nothing, because a handled attribute has already been blanked or set to
             ' %DELETE%.
             If Not iel.NextSibling Is Nothing Then
-                lozi = iel.NextSibling
-                If TypeOf lozi Is XmlElement Then
-                    Call SAPBWTEXTInAttributes(CType(lozi, XmlElement))
+                lNode = iel.NextSibling
+                If TypeOf lNode Is XmlElement Then
+                    Call SAPBWTEXTInAttributes(CType(lNode, XmlElement))
                 End If
             End If
         End Sub
@@ -1948,15 +1948,15 @@ Namespace T32T
         ''' <remarks>This function should be recursively callable</remarks>
         Private Sub SAP_BW_URLInAttributes(ByVal iel As XmlElement)
             Dim lAT As XmlAttribute
-            Dim lozi As XmlNode
+            Dim lNode As XmlNode
 
             For Each lAT In iel.Attributes
                 Call SAP_BW_URLInAttribute(lAT)
             Next
 
-            For Each lozi In iel.ChildNodes
-                If TypeOf lozi Is XmlElement Then
-                    Call SAP_BW_URLInAttributes(CType(lozi, XmlElement))
+            For Each lNode In iel.ChildNodes
+                If TypeOf lNode Is XmlElement Then
+                    Call SAP_BW_URLInAttributes(CType(lNode, XmlElement))
                 End If
             Next
             ' Attribute removals are queued while the Attributes collection is being enumerated
@@ -1979,12 +1979,12 @@ Namespace T32T
             ' Both markers must be present, and the end marker must not be at the very start. Only
             ' the first marker pair in the attribute is processed.
             If lAtUC.Value.IndexOf("[SAP_BW_URL:") >= 0 AndAlso lAtUC.Value.IndexOf(":SAP_BW_URL]") > 0 Then
-                Dim lhead As Boolean = False
+                Dim lIsWholeValue As Boolean = False
 
-                ' lhead is True only when the whole value is one marker. Only then is the
+                ' lIsWholeValue is True only when the whole value is one marker. Only then is the
                 ' attribute replaced. Otherwise it stays, and a MANUALWORK comment is added.
                 If lAtUC.Value.StartsWith("[SAP_BW_URL:") AndAlso lAtUC.Value.EndsWith(":SAP_BW_URL]") Then
-                    lhead = True
+                    lIsWholeValue = True
                 End If
 
                 Dim lurlin As String
@@ -2025,7 +2025,7 @@ Namespace T32T
                     End If
                 End While
                 'lponterror should not be true, this function would terminate anyway
-                Call injectCommand(lAtUC, larg, lhead)
+                Call injectCommand(lAtUC, larg, lIsWholeValue)
 
                 If lAtUC.Name = "href" AndAlso lAtUC.Value = "!SUBSTITUTED!" AndAlso TypeOf lAtUC.OwnerElement Is XmlElement Then
                     Call MarkAttributeForDeletion(lAtUC)
@@ -2161,17 +2161,17 @@ Namespace T32T
         ''' <param name="iel">XMLElement to examine</param>
         ''' <remarks>This function should be recursively callable</remarks>
         Private Sub SAP_BW_URLInScripts(ByVal iel As XmlElement, ByVal iInjectList As ArrayList)
-            Dim lozi As XmlNode
+            Dim lNode As XmlNode
             Dim lActlist As ArrayList
 
-            Dim lmayinsertzen As Boolean = False
+            Dim lIsOutermostCall As Boolean = False
             ' Only the outermost call creates the list, and only that call inserts its entries.
             ' The variables therefore move out of the scripts after the whole tree has been
             ' walked, so no ChildNodes list in use by the recursion changes while it is being
             ' enumerated.
             If iInjectList Is Nothing Then
                 lActlist = New ArrayList
-                lmayinsertzen = True
+                lIsOutermostCall = True
             Else
                 lActlist = iInjectList
             End If
@@ -2182,13 +2182,13 @@ Namespace T32T
                 Call SAP_BW_URLInScript(iel, lActlist)
             End If
 
-            For Each lozi In iel.ChildNodes
-                If TypeOf lozi Is XmlElement Then
-                    Call SAP_BW_URLInScripts(CType(lozi, XmlElement), lActlist)
+            For Each lNode In iel.ChildNodes
+                If TypeOf lNode Is XmlElement Then
+                    Call SAP_BW_URLInScripts(CType(lNode, XmlElement), lActlist)
                 End If
             Next
 
-            If lmayinsertzen Then
+            If lIsOutermostCall Then
                 Call InsertArrayList(iel, lActlist)
             End If
         End Sub
@@ -2226,7 +2226,7 @@ Namespace T32T
                 lsranfang = lContent.IndexOf("[SAP_BW_URL:", lsearchpos)
                 lsrend = lContent.IndexOf(":SAP_BW_URL]", lsearchpos)
                 If lsranfang > 0 AndAlso lContent.Substring(lsranfang - 1).StartsWith("""[SAP_BW_URL:") AndAlso lContent.Substring(lsrend).StartsWith(":SAP_BW_URL]""") Then
-                    Dim lhead As Boolean = False
+                    Dim lIsWholeValue As Boolean = False
 
                     Dim lJSVarName As String
                     Dim lurlin As String
@@ -2269,9 +2269,9 @@ Namespace T32T
                     ' the variable that collectCommand declares.
                     lContent = lContent.Insert(lsranfang - 1, lJSVarName) 'inject the JSVarNAME
 
-                    ' lhead is never set to True in this method, so every command collected from a
-                    ' script is treated as partial and gets a MANUALWORK comment.
-                    collectCommand(lScriptElement, lJSVarName, larg, iInjectList, lhead)
+                    ' lIsWholeValue is never set to True in this method, so every command collected
+                    ' from a script is treated as partial and gets a MANUALWORK comment.
+                    collectCommand(lScriptElement, lJSVarName, larg, iInjectList, lIsWholeValue)
 
                     lsearchpos = lsranfang + lJSVarName.Length 'the script element is now shorter than before
                 Else
@@ -2297,13 +2297,13 @@ Namespace T32T
         ''' <param name="iInjectList">ArrayList of scripts</param>
         ''' <remarks>Called by the parent method.</remarks>
         Private Sub SAP_BW_TEXTInScripts(ByVal iel As XmlElement, ByVal iInjectList As ArrayList)
-            Dim lozi As XmlNode
+            Dim lNode As XmlNode
             Dim lActlist As ArrayList
 
-            Dim lmayinsertzen As Boolean = False
+            Dim lIsOutermostCall As Boolean = False
             If iInjectList Is Nothing Then
                 lActlist = New ArrayList
-                lmayinsertzen = True
+                lIsOutermostCall = True
             Else
                 lActlist = iInjectList
             End If
@@ -2312,13 +2312,13 @@ Namespace T32T
                 Call SAP_BW_TEXTInScript(iel, lActlist)
             End If
 
-            For Each lozi In iel.ChildNodes
-                If TypeOf lozi Is XmlElement Then
-                    Call SAP_BW_TEXTInScripts(CType(lozi, XmlElement), lActlist)
+            For Each lNode In iel.ChildNodes
+                If TypeOf lNode Is XmlElement Then
+                    Call SAP_BW_TEXTInScripts(CType(lNode, XmlElement), lActlist)
                 End If
             Next
 
-            If lmayinsertzen Then
+            If lIsOutermostCall Then
                 Call InsertArrayList(iel, lActlist)
             End If
         End Sub
@@ -2348,7 +2348,7 @@ Namespace T32T
                 lsrend = lContent.IndexOf(":SAP_BW_TEXT]", lsearchpos)
                 'possible for this method has been already a replacement into the same script
                 If lsranfang > 0 AndAlso lContent.Substring(lsranfang - 1).StartsWith("""[SAP_BW_TEXT:") AndAlso lContent.Substring(lsrend).StartsWith(":SAP_BW_TEXT]""") Then
-                    Dim lhead As Boolean = False
+                    Dim lIsWholeValue As Boolean = False
 
                     Dim lJSVarName As String
                     Dim lurlin As String
