@@ -66,20 +66,20 @@ Public Class WADOutputFormat
     ''' </summary>
     Public Shared Overloads Function FilterStrings() As String
 
-        Dim FilterString As String = ""
+        Dim lFilter As String = ""
         Dim x As Integer
 
         For x = 0 To smFileExtensions.Length - 1
 
             If x = 0 Then
-                FilterString = smDropDownStrings(x) & "|*" & smFileExtensions(x)
+                lFilter = smDropDownStrings(x) & "|*" & smFileExtensions(x)
             Else
-                FilterString &= "|" & smDropDownStrings(x) & "|*" & smFileExtensions(x)
+                lFilter &= "|" & smDropDownStrings(x) & "|*" & smFileExtensions(x)
             End If
 
         Next
 
-        Return FilterString
+        Return lFilter
 
     End Function
 

@@ -119,13 +119,13 @@ Public Class WADctlConversionEditViewRTF
     ''' =============================================================================************************** 
     Private Sub MoveToLinePos(ByVal irow As Integer, ByVal ipos As Integer)
 
-        Dim newLength As Integer = CalcPositionFromHTML(ocxRTFHTML.Text, irow, ipos)
+        Dim lPos As Integer = CalcPositionFromHTML(ocxRTFHTML.Text, irow, ipos)
 
         'fix for 160252
         ocxRTFHTML.Focus()
         ' A zero-length selection places the caret only. Focus comes first, then Select, then
         ' ScrollToCaret, so the caret is shown and brought into view.
-        ocxRTFHTML.Select(newLength, 0)
+        ocxRTFHTML.Select(lPos, 0)
         ocxRTFHTML.ScrollToCaret()
         ' 160252 end of fix
 
@@ -639,7 +639,7 @@ Public Class WADctlConversionEditViewRTF
         mTimer.Start()
     End Sub
 
-    Private Sub ocxRTFEdit_TextChanged(ByVal e As System.Object, ByVal args As System.EventArgs) Handles ocxRTFHTML.TextChanged
+    Private Sub ocxRTFEdit_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ocxRTFHTML.TextChanged
         btnExec.Enabled = True
         btnRevertEdits.Enabled = True
         ' Stop followed by Start resets the interval, so the XML check runs only after edits
@@ -813,11 +813,11 @@ Public Class WADctlConversionEditViewRTF
             ' shown is iLinenumber + 1.
             mColPos = iColPos - 1
             mLineNum = iLinenumber + 1
-            Dim py As New SetTheText(AddressOf SetPanelText)
+            Dim lSetPanelText As New SetTheText(AddressOf SetPanelText)
             Try
                 ' Control.Invoke throws InvalidOperationException when the control has no window
                 ' handle, for example while it is closing. The update is then dropped.
-                Invoke(py)
+                Invoke(lSetPanelText)
             Catch ex As InvalidOperationException
             End Try
         End If

@@ -89,7 +89,7 @@ Friend Class WADdlgConversionEdit
     End Sub
 
 
-    Private Sub btnDiffJSPTaglib_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnDiffOutInStage.Click
+    Private Sub btnDiffOutInStage_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnDiffOutInStage.Click
         ShowDiffViewer(mConversionStep)
     End Sub
 

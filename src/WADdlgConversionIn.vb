@@ -111,7 +111,7 @@ Partial Public Class WADdlgConversionIn
     End Sub
 #End Region
 
-    Private Sub MenuItem2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuVerbose.Click
+    Private Sub mnuVerbose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuVerbose.Click
         If Me.mnuVerbose.Checked = False Then
             'CORE turn on verbose mode and refresh verbose version on this dialog
             Me.oConverterIn10.Reset()

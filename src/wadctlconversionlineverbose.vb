@@ -103,7 +103,7 @@ Friend Class WADctlConversionLineVerbose
 
     End Sub
 
-    Private Sub btnDiffJSPTaglib_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDiffOutInStage.Click
+    Private Sub btnDiffOutInStage_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDiffOutInStage.Click
         ShowDiffViewer(Me.oConverterIn, mConversionStep)
     End Sub
 

@@ -158,20 +158,20 @@ Namespace J2T
             Dim lreg As New Regex(lpat, RegexOptions.IgnoreCase)
             Dim liMatch As Match = lreg.Match(oTextIn)
 
-            Dim L1 As Integer
-            Dim L2 As Integer
+            Dim lLine As Integer
+            Dim lPos As Integer
             Dim lparams As String()
 
             While (Not liMatch Is Nothing) AndAlso liMatch.Success
                 Me.JSPPrefixes.Add(liMatch.Groups(2).Value, liMatch.Groups(1).Value)
 
                 BExTextServices.Index2LinePos(lStep, _
-                liMatch.Index, L1, L2)
+                liMatch.Index, lLine, lPos)
 
                 lparams = New String(4) {"Prefix ", liMatch.Groups(2).Value, """  typelib=""", liMatch.Groups(1).Value, """"}
 
                 RecordStep(Me.oTraceSW, IWADConversionStep.EnumStepState.OK, String.Concat(lparams), _
-                liMatch.Index, L1, L2, liMatch.Length, oTextIn, oTextIn, liMatch.Value)
+                liMatch.Index, lLine, lPos, liMatch.Length, oTextIn, oTextIn, liMatch.Value)
 
                 liMatch = liMatch.NextMatch
 
@@ -182,17 +182,17 @@ Namespace J2T
             lreg = New Regex(lpat, RegexOptions.IgnoreCase)
             liMatch = lreg.Match(oTextIn)
 
-            Dim L3 As Integer
-            Dim L4 As Integer
+            Dim lLine2 As Integer
+            Dim lPos2 As Integer
 
             While (Not liMatch Is Nothing) AndAlso liMatch.Success
                 Me.JSPPrefixes.Add(liMatch.Groups(1).Value, liMatch.Groups(2).Value)
                 BExTextServices.Index2LinePos(lStep, _
-                liMatch.Index, L3, L4)
+                liMatch.Index, lLine2, lPos2)
                 lparams = New String(4) {"Prefix ", liMatch.Groups(1).Value, """  typelib=""", liMatch.Groups(2).Value, """"}
 
                 RecordStep(Me.oTraceSW, IWADConversionStep.EnumStepState.OK, String.Concat(lparams), _
-                liMatch.Index, L3, L4, , oTextIn, , )
+                liMatch.Index, lLine2, lPos2, , oTextIn, , )
 
                 liMatch = liMatch.NextMatch
 
@@ -266,14 +266,14 @@ Namespace J2T
 
             ' Check if root exists at all
             Dim lRex As Regex = New Regex("<bi:bisp(?=[\s/>])([^>]*)>")
-            Dim lAdded As String
+            Dim lUnwrapped As String
             ' The whole text is wrapped in a new root only when no <bi:bisp followed by whitespace, /
             ' or > is found.
             If Not lRex.Match(lStep).Success Then
-                lAdded = lStep
+                lUnwrapped = lStep
                 lStep = String.Concat("<bi:bisp>" & vbNewLine, lStep, _
                                       vbNewLine & "</bi:bisp>")
-                Me.RecordStep(oTraceSW, IWADConversionStep.EnumStepState.OK, " bi:bisp inserted: ", 0, 0, 0, 10, lAdded, lStep)
+                Me.RecordStep(oTraceSW, IWADConversionStep.EnumStepState.OK, " bi:bisp inserted: ", 0, 0, 0, 10, lUnwrapped, lStep)
             End If
 
 
