@@ -14,7 +14,7 @@ Namespace J2T
         Inherits Converter
         ''' <summary>
         ''' Values are the step numbers passed to ExecuteStep and GetConvStep. 1 to 6 are
-        ''' consecutive, so the sequence check in DoExecxx accepts the normal order. 60 to 90 have
+        ''' consecutive, so the sequence check in DoExec accepts the normal order. 60 to 90 have
         ''' no case in either method.
         ''' </summary>
         Enum EnumSteps

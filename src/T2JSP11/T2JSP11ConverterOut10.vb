@@ -11,7 +11,7 @@ Namespace T2JSP11
         Inherits Converter
         ''' <summary>
         ''' Numbering starts at 0 here. With oLastNo at -1 for a fresh run, step 0 then step 1
-        ''' passes the sequence check in DoExecxx.
+        ''' passes the sequence check in DoExec.
         ''' </summary>
         Enum EnumSteps
             XSLT = 0
