@@ -30,7 +30,7 @@ Namespace com.sap.bi.et.Communication.RZX2
         ''' <summary>
         ''' Without a backend no stylesheet part comes back.
         ''' </summary>
-        Public Sub RZX2_MIG3X70_DATA_GET(ByRef x1 As String, ByRef x2 As String, ByRef x3 As String, ByRef x4 As String, ByRef x5 As String, ByRef x6 As String, ByRef x7 As String, ByRef x8 As String, ByRef x9 As String, ByRef iFunction As String, ByRef iReturnCode As Integer, ByRef iMessages As BICS_PROV_T_MESSAGE)
+        Public Sub RZX2_MIG3X70_DATA_GET(ByRef iXslt1 As String, ByRef iXslt2 As String, ByRef iXslt3 As String, ByRef iXslt4 As String, ByRef iXslt5 As String, ByRef iXslt6 As String, ByRef iXslt7 As String, ByRef iXslt8 As String, ByRef iXslt9 As String, ByRef iFunction As String, ByRef iReturnCode As Integer, ByRef iMessages As BICS_PROV_T_MESSAGE)
             iFunction = "RZX2_MIG3X70_DATA_GET"
             iReturnCode = 0
         End Sub

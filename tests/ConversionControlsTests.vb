@@ -112,7 +112,7 @@ Public Class ConversionControlsTests
             Dim lRows As List(Of WADctlConversionLineVerbose) = RowsOn(lForm, cSmall)
             Assert.Equal(14, lRows.Count)
 
-            Dim lRow As WADctlConversionLineVerbose = lRows.Single(Function(r) r.ConversionStep.StepNO = 1)
+            Dim lRow As WADctlConversionLineVerbose = lRows.Single(Function(r) r.ConversionStep.StepNO = T32TConverterIn10.EnumSteps.MASKURLTEXT)
             lRow.btnExec.PerformClick()
             Assert.Equal("Executed", lRow.ToolTip1.GetToolTip(lRow.lblRes))
             Assert.Contains("[SAP_BW_URL:", lRow.ConversionStep.TextOut)
@@ -135,7 +135,7 @@ Public Class ConversionControlsTests
     Public Sub TheEditDialogRunsTheStepOnTheEditedInput()
         Const cEdited As String = "<p><a href=""<SAP_BW_URL CMD='RESET'>"">Reset</a></p>"
         Using lForm As New Form()
-            Dim lRow As WADctlConversionLineVerbose = RowsOn(lForm, cSmall).Single(Function(r) r.ConversionStep.StepNO = 1)
+            Dim lRow As WADctlConversionLineVerbose = RowsOn(lForm, cSmall).Single(Function(r) r.ConversionStep.StepNO = T32TConverterIn10.EnumSteps.MASKURLTEXT)
             Dim lInput As String = Nothing
             Dim lTip As String = Nothing
             Using lModal As New Modal(Sub(f)
@@ -158,7 +158,7 @@ Public Class ConversionControlsTests
     <Fact>
     Public Sub TheEditDialogsDetailMarksTheMatchOfALogRow()
         Using lForm As New Form()
-            Dim lRow As WADctlConversionLineVerbose = RowsOn(lForm, cSmall).Single(Function(r) r.ConversionStep.StepNO = 1)
+            Dim lRow As WADctlConversionLineVerbose = RowsOn(lForm, cSmall).Single(Function(r) r.ConversionStep.StepNO = T32TConverterIn10.EnumSteps.MASKURLTEXT)
             lRow.btnExec.PerformClick()
             Dim lDetail As FrmConversionStepDetail = Nothing
             Using lModal As New Modal(Sub(f)
@@ -184,12 +184,12 @@ Public Class ConversionControlsTests
         lConverter.TextIN = cSmall
         lConverter.Convert()
         Using lDetail As New FrmConversionStepDetail()
-            lDetail.TheStep = lConverter.ConvStep(2)
+            lDetail.TheStep = lConverter.ConvStep(T32TConverterIn10.EnumSteps.PREFIXMIMES)
             lDetail.Show()
             Application.DoEvents()
             Assert.Equal(0, CType(lDetail.dtgSteps.DataSource, Data.DataView).Count)
             Assert.StartsWith("Step 2 ", lDetail.Text)
-            Assert.Equal(lConverter.ConvStep(2).TextOut, lDetail.rtfOUTPUT.Text)
+            Assert.Equal(lConverter.ConvStep(T32TConverterIn10.EnumSteps.PREFIXMIMES).TextOut, lDetail.rtfOUTPUT.Text)
             Assert.NotEqual("", lDetail.rtfINPUT.Text)
         End Using
     End Sub

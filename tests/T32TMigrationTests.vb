@@ -13,7 +13,7 @@ Public Class T32TMigrationTests
         Dim lConverter As New T32TConverterIn10()
         lConverter.TextIN = iTemplate
         Dim lDetails As IWADConversionDetails = lConverter
-        For i As Integer = 1 To 12
+        For i As Integer = T32TConverterIn10.EnumSteps.MASKURLTEXT To T32TConverterIn10.EnumSteps.UNFOLDTEXTBWURL
             lDetails.ExecuteStep(i)
         Next
         Assert.Equal(IWADConversion.EnumState.Executed, lDetails.ConvStep(T32TConverterIn10.EnumSteps.UNFOLDTEXTBWURL).State)
